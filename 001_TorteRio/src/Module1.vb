@@ -238,13 +238,13 @@ l01:
         ' other type keeps the enum's default value.
         Select Case sTransferType
             Case "02" ' Μισθοδοσίας
-                fTransferType = TorroVel.FileType.salary
+                fTransferType = TorroVel.FileType.AWBPayrollIBAN
             Case "03" ' Προμηθευτών
-                fTransferType = TorroVel.FileType.suppliers
+                fTransferType = TorroVel.FileType.AWBSuppliersIBAN
             Case "00"
-                fTransferType = TorroVel.FileType.others
+                fTransferType = TorroVel.FileType.AWBOtherIBAN
             Case "04"
-                fTransferType = TorroVel.FileType.others
+                fTransferType = TorroVel.FileType.AWBOtherIBAN
         End Select
         gFile.ByPass737 = bypass
         bytes = gFile.Convert(mStream, fTransferType, TorroVel.FileType.pain001)
@@ -573,13 +573,13 @@ errorproc:
             Dim fTransferType As TorroVel.FileType
             Select Case sTransferType
                 Case "02" ' Μισθοδοσίας
-                    fTransferType = TorroVel.FileType.salary
+                    fTransferType = TorroVel.FileType.AWBPayrollIBAN
                 Case "03" ' Προμηθευτών
-                    fTransferType = TorroVel.FileType.suppliers
+                    fTransferType = TorroVel.FileType.AWBSuppliersIBAN
                 Case "00"
-                    fTransferType = TorroVel.FileType.others
+                    fTransferType = TorroVel.FileType.AWBOtherIBAN
                 Case "04"
-                    fTransferType = TorroVel.FileType.others
+                    fTransferType = TorroVel.FileType.AWBOtherIBAN
             End Select
 
 

@@ -92,11 +92,11 @@ Public Class Alpha002File : Inherits File
         Dim currentOuputString As String = String.Empty
         ' Any other target type returns Nothing.
         Select Case TargetFileType
-            Case FileType.Disk
+            Case FileType.AwardRecall
 
                 outputFile = GetAwardRecall()
 
-            Case FileType.IBANDisk
+            Case FileType.AwardRecallIBAN
                 outputFile = GetAwardRecallIBAN()
 
 

@@ -181,7 +181,7 @@ Public Class DirectDebitIBANFile
 
                 bytFileContents = GetDirectDebitIBAN()
 
-            Case FileType.pain_008
+            Case FileType.Pain008
 
                 bytFileContents = GetPain008()
 

@@ -1,4 +1,5 @@
 Imports TorroVel.Utils
+Imports TorroVel.Utils.File
 
 ''' <summary>
 ''' Κλάση για το Αρχείο Αποπληρωμής

@@ -101,11 +101,11 @@ Public Class ExcelCreditIBANFile
 
         ' Any other target type returns Nothing.
         Select Case TargetFileType
-            Case FileType.ExcelCredit_To_ExcelCreditIBAN
+            Case FileType.ExcelCredit
                 lFileByteArray = GetExcelCredit()
-            Case FileType.ExcelCreditIBAN_To_ExcelCredit
+            Case FileType.ExcelCreditIBAN
                 lFileByteArray = GetExcelCreditIBAN()
-            Case FileType.ExcelCreditIBAN_To_Pain001
+            Case FileType.Pain001
                 lFileByteArray = GetPain001()
         End Select
 

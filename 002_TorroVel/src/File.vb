@@ -1,4 +1,5 @@
 Imports TorroVel.Utils
+Imports TorroVel.Utils.File
 
 ''' <summary>
 ''' Abstract Class Για Διαχείριση Αρχείων (Αυτός είναι ο κυριος Manager)

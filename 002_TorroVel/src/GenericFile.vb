@@ -360,7 +360,7 @@ Public Class GenericFile
                     End If
                 Case FileType.PAIN001
                     file = New Pain001File
-                Case FileType.PAIN002, FileType.PAIN002_Final
+                Case FileType.PAIN002, FileType.Pain002REJ
                     file = New Pain002File
                 Case FileType.Alpha002
                     file = New Alpha002File

@@ -12,6 +12,7 @@ Public Class IbanUtils
 
    Public Enum BankMode
       AlphaBank = 14
+      GalroTor = 14
       BOG = 10
       NBG = 11
       Geniki = 15

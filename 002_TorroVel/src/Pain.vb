@@ -9,8 +9,8 @@ Partial Public Class Utils
     Public Class Pain
         ''' <summary>
         ''' The purpose code decides first. The target file type is used only when PurposeCode is
-        ''' none of SALA, SUPP or GDSV. For example, "PENS" with TR014R01 gives "03", and "SALA"
-        ''' with TR014O00 gives "02". When neither matches, the result is an empty string.
+        ''' none of SALA, SUPP or GDSV. For example, "PENS" with AWBSuppliersIBAN gives "03", and "SALA"
+        ''' with AWBOther gives "02". When neither matches, the result is an empty string.
         ''' </summary>
         Public Shared Function GetPainToAWBFileType(ByVal PurposeCode As String, ByVal targetFileType As FileType) As String
             Dim awbFileType As String = String.Empty
@@ -26,11 +26,11 @@ Partial Public Class Utils
 
             If awbFileType = String.Empty Then
                 Select Case targetFileType
-                    Case FileType.TR014I00, FileType.TR014I01
+                    Case FileType.AWBPayroll, FileType.AWBPayrollIBAN
                         Return "02"
-                    Case FileType.TR014R00, FileType.TR014R01
+                    Case FileType.AWBSuppliers, FileType.AWBSuppliersIBAN
                         Return "03"
-                    Case FileType.TR014O00, FileType.TR014O01
+                    Case FileType.AWBOther, FileType.AWBOtherIBAN
                         Return "00"
                 End Select
             End If

@@ -6,7 +6,7 @@ Imports TorroVel.Utils
 ''' upload, or writes it back as pain.001.
 ''' </summary>
 Public Class Pain001File
-    Inherits Utils.File
+    Inherits File
 
 #Region " Variables "
     Private mGroupHeader As GroupHeader001
@@ -163,13 +163,13 @@ Public Class Pain001File
 
         ' Any other target type returns Nothing.
         Select Case TargetFileType
-            Case FileType.AWB,
-                FileType.AWBAIBT,
-                FileType.AWBAIRG
+            Case FileType.AWBPayroll,
+                FileType.AWBSuppliers,
+                FileType.AWBOther
                 outputFile = GetAWB()
-            Case FileType.AWBIBAN,
-                FileType.AWBIBANAIBT,
-                FileType.AWBIBANAIRG
+            Case FileType.AWBPayrollIBAN,
+                FileType.AWBSuppliersIBAN,
+                FileType.AWBOtherIBAN
                 outputFile = GetAWBIBAN()
             Case FileType.Pain001
                 outputFile = GetPain001()

@@ -1,4 +1,5 @@
 Module StringExtensions
+   <System.Runtime.CompilerServices.Extension()>
    Public Function XMLSanitize(ByVal aString As String) As String
       Dim retValue As String = String.Empty
       ' "&" is replaced first, otherwise the ampersands in the entities added below would be

@@ -1,5 +1,7 @@
 Imports TorroVel.Utils.File
 Imports TorroVel.Utils
+Imports TorroVel.Utils.Misc
+Imports TorroVel.Utils.Pain
 Imports Aspose.Cells
 
 Partial Public Class TRIBANFile

@@ -1,0 +1,125 @@
+''' <summary>
+''' The web-banking transfer file with 15-digit accounts: a header line (AWB_00) and one tab
+''' separated line per transfer (AWB_01). The IBAN targets and pain.001 go through AWBIBANFile.
+''' </summary>
+Public Class AWBFile : Inherits File
+
+    'Implementation of Records
+    Private mAWB_00 As New AWB_00
+    Private mAWB_01 As New List(Of AWB_01)
+    Public Property AWB_00() As AWB_00
+        Get
+            Return mAWB_00
+        End Get
+        Set(ByVal value As AWB_00)
+            mAWB_00 = value
+        End Set
+    End Property
+    Public Property AWB_01() As List(Of AWB_01)
+        Get
+            Return mAWB_01
+        End Get
+        Set(ByVal value As List(Of AWB_01))
+            mAWB_01 = value
+        End Set
+    End Property
+
+    'File Processing
+    Public Overrides Sub ProcessFile()
+        Try
+            ' Counts every row, blank ones included, so it follows the physical line number.
+            mCurrentRow = 1
+            mFileRows = Utils.File.LoadTextFile(FileStream, ByPass737)
+            Dim headerRead As Boolean = False
+
+            For Each r As String In mFileRows
+                If r.Trim() <> String.Empty Then
+                    If Not headerRead Then
+                        headerRead = True
+                        Me.AWB_00.Deserialize(r)
+                        If Not Me.AWB_00.Validate(r) Then
+                            If Me.HandleRecordError(Me.AWB_00) > 0 Then Exit For
+                        End If
+                        ' The header's type must be the type the file is converted as.
+                        If GetAWBFileType() <> String.Empty AndAlso Me.AWB_00.FileType <> GetAWBFileType() Then
+                            HandleGenericError(ErrorSeverity.Critical, 999, "AWBFile: File type '" & Me.AWB_00.FileType & "' is not '" & GetAWBFileType() & "'.",
+                                               "Το αρχείο δεν είναι του τύπου που επιλέξατε.")
+                            Exit For
+                        End If
+                    Else
+                        Dim objRecord As New AWB_01
+                        objRecord.Deserialize(r)
+                        If objRecord.Validate(r) Then
+                            Me.AWB_01.Add(objRecord)
+                        Else
+                            If Me.HandleRecordError(objRecord) > 0 Then Exit For
+                        End If
+                    End If
+                End If
+
+                mCurrentRow += 1
+            Next
+        Catch ex As System.Exception
+            mErrorCode = 999
+            mErrorMessage = ex.Message
+            mErrorMessageFriendly = "Παρουσιάστηκε σφάλμα κατά την επεξεργασία του αρχείου. Παρακαλούμε ελέγξτε πάλι το αρχείο και δοκιμάστε ξανά."
+            mErrorSeverity = ErrorSeverity.Critical
+        End Try
+    End Sub
+
+    'Generate the byte array of the converted file
+    Public Overrides Function SaveFile() As Byte()
+        ' Any other target type returns Nothing.
+        Dim byOutput() As Byte = Nothing
+
+        Select Case TargetFileType
+            Case FileType.AWBPayroll, FileType.AWBSuppliers, FileType.AWBOther
+                byOutput = GetAWB()
+            Case FileType.AWBPayrollIBAN, FileType.AWBSuppliersIBAN, FileType.AWBOtherIBAN, FileType.Pain001
+                byOutput = GetAWBIBAN()
+        End Select
+
+        Return byOutput
+    End Function
+
+    Private Function GetAWB() As Byte()
+        Dim fileRows As New List(Of String)
+        fileRows.Add(Me.AWB_00.Serialize)
+        For Each objRecord In Me.AWB_01
+            fileRows.Add(objRecord.Serialize)
+        Next
+
+        Return Utils.File.SaveTextFile(fileRows, False)
+    End Function
+
+    ''' <summary>
+    ''' Copies the records with IBAN accounts into an AWBIBANFile, which writes the IBAN layout
+    ''' or pain.001.
+    ''' </summary>
+    Private Function GetAWBIBAN() As Byte()
+        Dim objFileOutput As New AWBIBANFile
+        objFileOutput.SourceFileType = Me.SourceFileType
+        objFileOutput.TargetFileType = Me.TargetFileType
+        objFileOutput.FileName = Me.FileName
+        objFileOutput.CPayID = Me.CPayID
+        objFileOutput.KXP = Me.KXP
+        objFileOutput.AA = Me.AA
+
+        objFileOutput.AWBIBAN_00.DebitAccount = IbanUtils.GetIbanAccount(IbanUtils.CountryMode.GR, IbanUtils.BankMode.GalroTor, Me.AWB_00.DebitAccount)
+        objFileOutput.AWBIBAN_00.FileType = Me.AWB_00.FileType
+        objFileOutput.AWBIBAN_00.TotalRecords = Me.AWB_00.TotalRecords
+
+        For Each objRecord In Me.AWB_01
+            Dim objRecordOutput As New AWBIBAN_01
+            objRecordOutput.CreditAccount = IbanUtils.GetIbanAccount(IbanUtils.CountryMode.GR, IbanUtils.BankMode.GalroTor, objRecord.CreditAccount)
+            objRecordOutput.Amount = objRecord.Amount
+            objRecordOutput.ReasonDepositor = objRecord.ReasonDepositor
+            objRecordOutput.ReasonBeneficiary = objRecord.ReasonBeneficiary
+            objFileOutput.AWBIBAN_01.Add(objRecordOutput)
+        Next
+
+        Dim byOutput() As Byte = objFileOutput.SaveFile()
+        Me.FileName = objFileOutput.FileName
+        Return byOutput
+    End Function
+End Class

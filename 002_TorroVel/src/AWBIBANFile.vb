@@ -1,0 +1,141 @@
+''' <summary>
+''' The web-banking transfer file with IBAN accounts, the file TorteRio writes: a header line
+''' (AWBIBAN_00) and one tab separated line per transfer (AWBIBAN_01).
+''' </summary>
+Public Class AWBIBANFile : Inherits File
+
+    'Implementation of Records
+    Private mAWBIBAN_00 As New AWBIBAN_00
+    Private mAWBIBAN_01 As New List(Of AWBIBAN_01)
+    Public Property AWBIBAN_00() As AWBIBAN_00
+        Get
+            Return mAWBIBAN_00
+        End Get
+        Set(ByVal value As AWBIBAN_00)
+            mAWBIBAN_00 = value
+        End Set
+    End Property
+    Public Property AWBIBAN_01() As List(Of AWBIBAN_01)
+        Get
+            Return mAWBIBAN_01
+        End Get
+        Set(ByVal value As List(Of AWBIBAN_01))
+            mAWBIBAN_01 = value
+        End Set
+    End Property
+
+    'File Processing
+    Public Overrides Sub ProcessFile()
+        Try
+            ' Counts every row, blank ones included, so it follows the physical line number.
+            mCurrentRow = 1
+            mFileRows = Utils.File.LoadTextFile(FileStream, ByPass737)
+            Dim headerRead As Boolean = False
+
+            For Each r As String In mFileRows
+                If r.Trim() <> String.Empty Then
+                    If Not headerRead Then
+                        headerRead = True
+                        Me.AWBIBAN_00.Deserialize(r)
+                        If Not Me.AWBIBAN_00.Validate(r) Then
+                            If Me.HandleRecordError(Me.AWBIBAN_00) > 0 Then Exit For
+                        End If
+                        ' The header's type must be the type the file is converted as.
+                        If GetAWBFileType() <> String.Empty AndAlso Me.AWBIBAN_00.FileType <> GetAWBFileType() Then
+                            HandleGenericError(ErrorSeverity.Critical, 999, "AWBIBANFile: File type '" & Me.AWBIBAN_00.FileType & "' is not '" & GetAWBFileType() & "'.",
+                                               "Το αρχείο δεν είναι του τύπου που επιλέξατε.")
+                            Exit For
+                        End If
+                    Else
+                        Dim objRecord As New AWBIBAN_01
+                        objRecord.Deserialize(r)
+                        If objRecord.Validate(r) Then
+                            Me.AWBIBAN_01.Add(objRecord)
+                        Else
+                            If Me.HandleRecordError(objRecord) > 0 Then Exit For
+                        End If
+                    End If
+                End If
+
+                mCurrentRow += 1
+            Next
+        Catch ex As System.Exception
+            mErrorCode = 999
+            mErrorMessage = ex.Message
+            mErrorMessageFriendly = "Παρουσιάστηκε σφάλμα κατά την επεξεργασία του αρχείου. Παρακαλούμε ελέγξτε πάλι το αρχείο και δοκιμάστε ξανά."
+            mErrorSeverity = ErrorSeverity.Critical
+        End Try
+    End Sub
+
+    'Generate the byte array of the converted file
+    Public Overrides Function SaveFile() As Byte()
+        ' Any other target type returns Nothing.
+        Dim byOutput() As Byte = Nothing
+
+        Select Case TargetFileType
+            Case FileType.AWBPayroll, FileType.AWBSuppliers, FileType.AWBOther
+                byOutput = GetAWB()
+            Case FileType.AWBPayrollIBAN, FileType.AWBSuppliersIBAN, FileType.AWBOtherIBAN
+                byOutput = GetAWBIBAN()
+            Case FileType.Pain001
+                byOutput = GetPain001()
+        End Select
+
+        Return byOutput
+    End Function
+
+    Private Function GetAWBIBAN() As Byte()
+        Dim fileRows As New List(Of String)
+        fileRows.Add(Me.AWBIBAN_00.Serialize)
+        For Each objRecord In Me.AWBIBAN_01
+            fileRows.Add(objRecord.Serialize)
+        Next
+
+        Return Utils.File.SaveTextFile(fileRows, False)
+    End Function
+
+    ''' <summary>
+    ''' Copies the records with 15-digit accounts into an AWBFile; the message to the beneficiary
+    ''' has no place there and is dropped.
+    ''' </summary>
+    Private Function GetAWB() As Byte()
+        Dim objFileOutput As New AWBFile
+        objFileOutput.SourceFileType = Me.SourceFileType
+        objFileOutput.TargetFileType = Me.TargetFileType
+
+        objFileOutput.AWB_00.DebitAccount = IbanUtils.GetLocalAccount(IbanUtils.CountryMode.GR, IbanUtils.BankMode.GalroTor, Me.AWBIBAN_00.DebitAccount)
+        objFileOutput.AWB_00.FileType = Me.AWBIBAN_00.FileType
+        objFileOutput.AWB_00.TotalRecords = Me.AWBIBAN_00.TotalRecords
+
+        For Each objRecord In Me.AWBIBAN_01
+            Dim objRecordOutput As New AWB_01
+            objRecordOutput.CreditAccount = IbanUtils.GetLocalAccount(IbanUtils.CountryMode.GR, IbanUtils.BankMode.GalroTor, objRecord.CreditAccount)
+            objRecordOutput.Amount = objRecord.Amount
+            objRecordOutput.ReasonDepositor = objRecord.ReasonDepositor
+            objRecordOutput.ReasonBeneficiary = objRecord.ReasonBeneficiary
+            objFileOutput.AWB_01.Add(objRecordOutput)
+        Next
+
+        Return objFileOutput.SaveFile()
+    End Function
+
+    ''' <summary>
+    ''' One pain.001 payment group per transfer, the shape Pain001File reads back into this file;
+    ''' the purpose code follows the source type (SALA, SUPP, GDSV).
+    ''' </summary>
+    Private Function GetPain001() As Byte()
+        Dim sbuilder As New System.Text.StringBuilder()
+        sbuilder.Append("<?xml version=""1.0"" encoding=""utf-8"" standalone=""yes""?>")
+        sbuilder.Append("<Document xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" xmlns=""urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"">")
+        sbuilder.Append("<CstmrCdtTrfInitn>")
+        sbuilder.Append(Me.AWBIBAN_00.ToPain001Header(Me.AWBIBAN_00.DebitAccount, Me.AWBIBAN_01.Count, Math.Round(Me.AWBIBAN_01.Sum(Function(r) r.Amount), 2)))
+        For Each objRecord In Me.AWBIBAN_01
+            sbuilder.Append(objRecord.ToPain001PaymentInformation(GetAWBToPainFileType(), Me.AWBIBAN_00.DebitAccount, objRecord.CreditAccount, objRecord.RemittanceInfo))
+        Next
+        sbuilder.Append("</CstmrCdtTrfInitn>")
+        sbuilder.Append("</Document>")
+
+        FileName = GetFileName("pain001")
+        Return Utils.File.SaveTextFile(New List(Of String) From {sbuilder.ToString()}, True)
+    End Function
+End Class

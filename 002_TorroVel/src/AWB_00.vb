@@ -1,0 +1,41 @@
+''' <summary>
+''' Header line of the web-banking transfer file: payer account (15 digits), file type ("02"
+''' payroll, "03" suppliers, "00" other) and record count, separated by tabs.
+''' </summary>
+Public Class AWB_00 : Inherits Record
+
+    Public Property DebitAccount As String = String.Empty
+    Public Property FileType As String = String.Empty
+    Public Property TotalRecords As Integer
+
+    Protected Overridable Function IsAccount(ByVal account As String) As Boolean
+        Return account.Length = 15 AndAlso Utils.Validation.ValidateLocalAccount(account)
+    End Function
+
+    Public Overrides Function Validate(ByVal strRecord As String) As Boolean
+        Dim parts() As String = strRecord.Split(CChar(vbTab))
+        If parts.Length < 3 OrElse Not IsAccount(DebitAccount) OrElse Not IsNumeric(parts(2).Trim()) Then
+            MyBase.mErrorSeverity = ErrorSeverity.Critical
+            MyBase.mErrorCode = Me.GetType().Name
+            MyBase.mErrorDescription = "Η επικεφαλίδα του αρχείου δεν είναι σωστή (λογαριασμός χρέωσης, τύπος, πλήθος εγγραφών)."
+            Return False
+        End If
+        Return True
+    End Function
+
+    Public Overrides Function Serialize() As String
+        Return DebitAccount & vbTab & FileType & vbTab & TotalRecords.ToString.PadLeft(4, "0"c) & vbCrLf
+    End Function
+
+    Public Overrides Sub Deserialize(ByVal strRecord As String)
+        Dim parts() As String = (strRecord & vbTab & vbTab).Split(CChar(vbTab))
+        DebitAccount = parts(0).Trim()
+        FileType = parts(1).Trim()
+        TotalRecords = CInt(Val(parts(2).Trim()))
+    End Sub
+
+    ''' <summary>The pain.001 group header; debitIban is the payer as an IBAN.</summary>
+    Public Function ToPain001Header(ByVal debitIban As String, ByVal totalTxons As Integer, ByVal totalAmount As Double) As String
+        Return CreatePain001Header(debitIban, totalTxons, totalAmount)
+    End Function
+End Class

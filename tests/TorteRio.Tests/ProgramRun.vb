@@ -1,0 +1,50 @@
+Imports System.Threading
+
+''' <summary>
+''' Runs the program as its user starts it (Module1.Main on a UI thread) and hands the steps of
+''' a test to that thread. The program's message boxes are answered and their text kept.
+''' </summary>
+Public Class ProgramRun
+    Public Shared ReadOnly Messages As New List(Of String)
+    Private Shared mThread As Thread
+    Private Shared ReadOnly mReady As New ManualResetEvent(False)
+    Public Shared Answer As DialogResult = DialogResult.Yes
+
+    Private Shared Sub Start()
+        If mThread IsNot Nothing Then Return
+        mThread = New Thread(
+            Sub()
+                Dim timer As New System.Windows.Forms.Timer With {.Interval = 100}
+                AddHandler timer.Tick,
+                    Sub()
+                        If mainForm IsNot Nothing AndAlso mainForm.Visible Then mReady.Set()
+                        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                            If f IsNot mainForm AndAlso f.Modal AndAlso f.GetType().Name.Contains("MessageBox") Then
+                                Messages.Add(String.Join(" ", f.Controls.Cast(Of Control)().Select(Function(c) c.Text)))
+                                f.DialogResult = If(f.Controls.Cast(Of Control)().Any(Function(c) c.Text = "No" OrElse c.Text = "&No"), Answer, DialogResult.OK)
+                            End If
+                        Next
+                    End Sub
+                timer.Start()
+                Module1.Main()
+            End Sub)
+        mThread.SetApartmentState(ApartmentState.STA)
+        mThread.IsBackground = True
+        mThread.Start()
+        Assert.True(mReady.WaitOne(60000), "the main window did not come up")
+    End Sub
+
+    ''' <summary>Runs a step on the program's thread and waits for it.</summary>
+    Public Shared Sub Run(ByVal steps As Action)
+        Start()
+        Dim failure As Exception = Nothing
+        mainForm.Invoke(Sub()
+                            Try
+                                steps()
+                            Catch ex As Exception
+                                failure = ex
+                            End Try
+                        End Sub)
+        If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+    End Sub
+End Class
