@@ -62,7 +62,7 @@ Module Module1
         ' Initialize runs first, so hiding the controls also clears all loaded rows and totals.
         ' Every rejection path in readfile depends on this.
         Initialize()
-        For Each ctl As Control In ShowFile.Controls
+        For Each ctl As Control In mainForm.Controls
             If ctl.Tag = "hide" Then ctl.Visible = False
         Next
     End Function
@@ -70,7 +70,7 @@ Module Module1
 
     'Εμφανίζει όλα τα controls της φόρμας
     Public Function ShowAllControls()
-        For Each ctl As Control In ShowFile.Controls
+        For Each ctl As Control In mainForm.Controls
             If ctl.Tag = "hide" Then ctl.Visible = True
         Next
         ' Showing the controls also marks the data as saved and reapplies the field layout for
@@ -221,15 +221,15 @@ l01:
 
         SelectedFileName = mainForm.CommonDialog1Save.FileName
 
-        ' The text file is read back as code page 1253 and re-encoded as UTF-8 for the converter,
-        ' which receives a stream, not a path.
-        Dim sReader As StreamReader = New StreamReader(SelectedFileName, System.Text.Encoding.GetEncoding(1253))
+        ' The text file is read back in the system's code page, the one FileOpen wrote it in, and
+        ' handed to the converter as code page 1253, which the converter reads.
+        Dim sReader As StreamReader = New StreamReader(SelectedFileName, System.Text.Encoding.Default)
         Dim data As String = String.Empty
         Using (sReader)
             data = sReader.ReadToEnd
         End Using
 
-        Dim mStream As New MemoryStream(Encoding.UTF8.GetBytes(data))
+        Dim mStream As New MemoryStream(Encoding.GetEncoding(1253).GetBytes(data))
         Dim bytes() As Byte = Nothing
         Dim gFile As New TorroVel.GenericFile
         Dim bypass As Boolean = True
@@ -471,7 +471,7 @@ errorproc:
         ' The result depends on the account fields of the main form, not only on num, so those
         ' fields must be filled before this is called.
         If Mid(mainForm.CreditAccount.Text, 16, 2) <> "18" And Mid(mainForm.DebitAccount.Text, 16, 2) <> "18" Then
-            st = String.Format(CDbl(num), "000000000000.00")
+            st = Format(CDbl(num), "000000000000.00")
         Else
             st = num
         End If
@@ -1425,6 +1425,21 @@ LABELERROR:
 
     End Function
 
+    ' Η πρώτη γραμμή του αρχείου: ο τρέχων χρεούμενος, ο τύπος και το πλήθος των εγγραφών, όπως τη διαβάζει η readfile.
+    Function SaveHeader() As String
+        Dim count As String = Format(Val(mainForm.Total.Text), "0000")
+        Select Case sTransferType
+            Case "04"
+                Return mainForm.CreditAccount.Text & Chr(9) & mainForm.TransferDate.Text & Chr(9) & count
+            Case "20", "22"
+                Return mainForm.CreditAccount.Text & Chr(9) & mainForm.TransferDate.Text & Chr(9) & sTransferType & Chr(9) & count
+            Case "21"
+                Return mainForm.CreditAccount.Text & Chr(9) & mainForm.TransferDate.Text & Chr(9) & resolve("month", LTrim(RTrim(mainForm.cmbperiod.Text))) & LTrim(RTrim(mainForm.cmbyear.Text)) & Chr(9) & sTransferType & Chr(9) & count
+            Case Else
+                Return mainForm.CreditAccount.Text & Chr(9) & sTransferType & Chr(9) & count
+        End Select
+    End Function
+
     'Ελέγχει αν υπάρχουν εγγραφές, αν ο χρεούμενος είναι έγκυρος και αν έχει δοθεί ημερομηνία
     Function CheckHeader() As Boolean
         On Error GoTo LABELERROR
@@ -1506,7 +1521,7 @@ Label1:
             mainForm.LblFILENAME.Visible = True
         Else
             ShowFileName = ""
-            ShowFile.LblFILENAME.Visible = False
+            mainForm.LblFILENAME.Visible = False
         End If
         Exit Function
 errorproc:

@@ -440,6 +440,71 @@ ErrHandler:
         End If
     End Sub
 
+    ''' <summary>
+    ''' True while the rows come from a file of another format (diskette, Alphaline, pain.001), so
+    ''' that Save asks for a name instead of writing over that file.
+    ''' </summary>
+    Private ConvertedSource As Boolean
+
+    ' Opens a file of the given type: ftpType or alineType non-empty picks the converting reader.
+    Private Sub OpenFileAs(ByVal transferType As String, ByVal ftpType As String, ByVal alineType As String)
+        If CheckSavedWhenNavigate() = False Then
+            Exit Sub
+        End If
+        ReadOtherFiles.FTPsTransferType = ftpType
+        ReadOtherFiles.ALINEsTransferType = alineType
+        sTransferType = transferType
+        OpenFileProc()
+        ConvertedSource = ftpType <> "" Or alineType <> "" Or InStr(CommonDialog1Open.FileName.ToUpper, ".XML") > 0
+    End Sub
+    Public Sub mnuOpenFileItemSalary_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles mnuOpenFileItemSalary.Click
+        OpenFileAs("02", "", "")
+    End Sub
+    Public Sub mnuOpenFileItemSuppliers_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles mnuOpenFileItemSuppliers.Click
+        OpenFileAs("03", "", "")
+    End Sub
+    Public Sub mnuOpenFileItemOtherDirect_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles mnuOpenFileItemOtherDirect.Click
+        OpenFileAs("00", "", "")
+    End Sub
+    Public Sub mnuOpenFileItemSelectedDate_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles mnuOpenFileItemSelectedDate.Click
+        OpenFileAs("04", "", "")
+    End Sub
+    Public Sub mnuOpenFileItemTEBE_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles mnuOpenFileItemTEBE.Click
+        OpenFileAs("22", "", "")
+    End Sub
+    Public Sub mnuOpenFileItemIKA_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles mnuOpenFileItemIKA.Click
+        OpenFileAs("21", "", "")
+    End Sub
+    Public Sub mnuOpenFileItemFPA_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles mnuOpenFileItemFPA.Click
+        OpenFileAs("20", "", "")
+    End Sub
+
+    ' Αποθήκευση: στο ίδιο αρχείο, ή με νέο όνομα για νέο αρχείο ή αρχείο από μετατροπή.
+    Public Sub mnuSaveFileItem_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles mnuSaveFileItem.Click
+        If SelectedFileName = "" Or ConvertedSource Then
+            mnuSaveFileItemLike_Click(eventSender, eventArgs)
+        ElseIf CheckHeader() AndAlso CheckBeforeSaveFile() Then
+            CommonDialog1Save.FileName = SelectedFileName
+            Header = SaveHeader()
+            WriteFile()
+        End If
+    End Sub
+
+    ' Αποθήκευση ως: το αρχείο κειμένου (.txt) και το pain.001 (.xml) δίπλα του.
+    Public Sub mnuSaveFileItemLike_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles mnuSaveFileItemLike.Click
+        If Not (CheckHeader() AndAlso CheckBeforeSaveFile()) Then Exit Sub
+        With CommonDialog1Save
+            .Filter = "Text files (*.txt)|*.txt"
+            .DefaultExt = "txt"
+            .Title = "Επιλέξτε το όνομα και την διαδρομή του αρχείου "
+            .InitialDirectory = Files_Location
+            If .ShowDialog() <> DialogResult.OK Then Exit Sub
+        End With
+        Header = SaveHeader()
+        WriteFile()
+        If FileSaved Then ConvertedSource = False
+    End Sub
+
     Public Sub mnuCreateFileItemTEBE_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles mnuCreateFileItemTEBE.Click
         If CheckSavedWhenNavigate() = False Then
             Exit Sub

@@ -1,0 +1,101 @@
+''' <summary>Create, Save As, Save, Open of the program's text file and of its pain.001 XML.</summary>
+Public Class FileTests
+    Public Shared ReadOnly Folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "TorteRioTests")).FullName
+    Public Const Payer As String = "GR4101401000100002101000001"
+
+    Public Shared Sub AddRow(ByVal account As String, ByVal amount As String, ByVal reason1 As String, ByVal reason2 As String, Optional ByVal message As String = "")
+        mainForm.DebitAccount.Text = account
+        mainForm.Amount.Text = amount
+        mainForm.ReasonFrom.Text = reason1
+        mainForm.ReasonTo.Text = reason2
+        mainForm.REMITTANCEtxt.Text = message
+        mainForm.AddToFile.PerformClick()
+    End Sub
+
+    ''' <summary>A new payroll file with three rows, one with a Greek reason.</summary>
+    Public Shared Sub NewPayroll()
+        FileSaved = True
+        mainForm.mnuCreateFileItemSalary.PerformClick()
+        mainForm.CreditAccount.Text = Payer
+        AddRow("GR9001401000100002000000003", "150,00", "ΜΙΣΘΟΣ", "ΙΑΝΟΥΑΡΙΟΣ", "Πληρωμή μηνός")
+        AddRow("GR6301401000100002000000004", "75,50", "MISTHOS", "FEB")
+        AddRow("100002001000005", "10", "MISTHOS", "MAR")
+    End Sub
+
+    Public Shared Function Rows() As List(Of String)
+        Return mainForm.AccountsFile.Items.Cast(Of Object)().Select(Function(o) CStr(o)).ToList()
+    End Function
+
+    <Fact>
+    Public Sub SaveAsWritesTheTextAndThePain001AndBothOpenAgain()
+        Dim txt As String = IO.Path.Combine(Folder, "payroll.txt")
+        Dim xml As String = IO.Path.Combine(Folder, "payroll.xml")
+        IO.File.Delete(txt) : IO.File.Delete(xml)
+        Dim created As List(Of String) = Nothing
+        ProgramRun.Run(Sub()
+                           NewPayroll()
+                           created = Rows()
+                           ProgramRun.NextFile = txt
+                           mainForm.mnuSaveFileItemLike.PerformClick()
+                       End Sub)
+        Assert.Equal(3, created.Count)
+        Dim text() As String = IO.File.ReadAllLines(txt)
+        Assert.Equal(Payer & vbTab & "02" & vbTab & "0003", text(0))
+        Assert.Contains("ΙΑΝΟΥΑΡΙΟΣ", text(1))
+        Dim pain As String = IO.File.ReadAllText(xml)
+        Assert.Contains("<IBAN>GR9001401000100002000000003</IBAN>", pain)
+        Assert.Contains("<InstdAmt Ccy=""EUR"">75.5</InstdAmt>", pain)
+        Assert.Contains("<Issr>ΜΙΣΘΟΣ</Issr>", pain)
+        Assert.Contains("ΙΑΝΟΥΑΡΙΟΣ", pain)
+        Assert.Contains("<IBAN>GR8301401000100002001000005</IBAN>", pain)
+
+        For Each name In {txt, xml}
+            Dim opened As List(Of String) = Nothing
+            ProgramRun.Run(Sub()
+                               ProgramRun.NextFile = name
+                               mainForm.mnuOpenFileItemSalary.PerformClick()
+                               opened = Rows()
+                               Assert.True(mainForm.AccountsFile.Visible)
+                               Assert.Equal(Payer, mainForm.CreditAccount.Text)
+                           End Sub)
+            Assert.Equal(created.Select(Function(r) r.Substring(0, 40)), opened.Select(Function(r) r.Substring(0, 40)))
+            Assert.Contains(opened, Function(r) r.Contains("ΙΑΝΟΥΑΡΙΟΣ"))
+        Next
+        Assert.Contains("Το αρχείο φορτώθηκε επιτυχώς!", String.Join("|", ProgramRun.Messages))
+    End Sub
+    <Fact>
+    Public Sub SaveWritesBackToTheOpenedFileWithTheCurrentHeader()
+        Dim txt As String = IO.Path.Combine(Folder, "resave.txt")
+        IO.File.WriteAllText(txt, Payer & vbTab & "02" & vbTab & "0001" & vbCrLf & "GR9001401000100002000000003" & vbTab & "150,00" & vbTab & "A" & vbTab & "B" & vbCrLf)
+        ProgramRun.Run(Sub()
+                           ProgramRun.NextFile = txt
+                           mainForm.mnuOpenFileItemSalary.PerformClick()
+                           AddRow("GR6301401000100002000000004", "20", "C", "D")
+                           mainForm.mnuSaveFileItem.PerformClick()
+                           Assert.True(FileSaved)
+                       End Sub)
+        Dim text() As String = IO.File.ReadAllLines(txt)
+        Assert.Equal(Payer & vbTab & "02" & vbTab & "0002", text(0))
+        Assert.StartsWith("GR6301401000100002000000004" & vbTab & "20,00", text(2))
+        Assert.True(IO.File.Exists(IO.Path.ChangeExtension(txt, ".xml")))
+    End Sub
+
+    <Fact>
+    Public Sub OpenNamesTheBadRowsAndRefusesAnotherType()
+        Dim txt As String = IO.Path.Combine(Folder, "bad.txt")
+        IO.File.WriteAllText(txt, Payer & vbTab & "02" & vbTab & "0002" & vbCrLf &
+                             "GR9001401000100002000000003" & vbTab & "150,00" & vbTab & "A" & vbTab & "B" & vbCrLf &
+                             "GR6301401000100002000000004" & vbTab & "1,234" & vbTab & "A" & vbTab & "B" & vbCrLf)
+        ProgramRun.Messages.Clear()
+        ProgramRun.Run(Sub()
+                           ProgramRun.NextFile = txt
+                           mainForm.mnuOpenFileItemSalary.PerformClick()
+                           Assert.Equal(1, mainForm.AccountsFile.Items.Count)
+                           ProgramRun.NextFile = txt
+                           mainForm.mnuOpenFileItemSuppliers.PerformClick()
+                           Assert.Equal(0, mainForm.AccountsFile.Items.Count)
+                       End Sub)
+        Assert.Contains(ProgramRun.Messages, Function(m) m.Contains("Στο αρχείο δεν μπόρεσε να φορτωθεί η παρακάτω γραμμή") AndAlso m.EndsWith(vbCr & "2"))
+        Assert.Contains(ProgramRun.Messages, Function(m) m.Contains("Το αρχείο που επιλέξατε δεν είναι τύπου Πληρωμής Προμηθευτών"))
+    End Sub
+End Class
