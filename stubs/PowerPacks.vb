@@ -69,7 +69,7 @@ Namespace Global.Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6
 
     ''' <summary>
     ''' Collects what is printed page by page and sends the pages to the default printer at EndDoc.
-    ''' Where no printer is installed the pages are drawn all the same, into PNG files
+    ''' Where no printer is installed the pages (A4) are drawn all the same, into PNG files
     ''' (TorteRio_print_page1.png, ...) in the temporary folder, whose names LastPages holds.
     ''' </summary>
     Public Class Printer
@@ -106,8 +106,11 @@ Namespace Global.Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6
 
         Private ReadOnly Property PaperTwips As Size
             Get
-                Dim paper As PaperSize = New PrinterSettings().DefaultPageSettings.PaperSize
-                Dim size As New Size(paper.Width * 144 \ 10, paper.Height * 144 \ 10)
+                Dim size As New Size(11906, 16838)
+                If HasPrinter Then
+                    Dim paper As PaperSize = New PrinterSettings().DefaultPageSettings.PaperSize
+                    size = New Size(paper.Width * 144 \ 10, paper.Height * 144 \ 10)
+                End If
                 Return If(Orientation = PrinterObjectConstants.vbPRORLandscape, New Size(size.Height, size.Width), size)
             End Get
         End Property
@@ -178,37 +181,41 @@ Namespace Global.Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6
             CurrentY = 0
         End Sub
 
+        Private Shared ReadOnly Property HasPrinter As Boolean
+            Get
+                Return PrinterSettings.InstalledPrinters.Count > 0
+            End Get
+        End Property
+
+        ''' <summary>Draws one page, half an inch in from the edges.</summary>
+        Private Sub DrawPage(ByVal g As Graphics, ByVal pageIndex As Integer)
+            g.PageUnit = GraphicsUnit.Point
+            For Each it As Item In mPages(pageIndex)
+                g.DrawString(it.Text, it.Font, Brushes.Black, (it.X + 720) / 20, (it.Y + 720) / 20, StringFormat.GenericTypographic)
+            Next
+        End Sub
+
         ''' <summary>Sends the pages to the printer, or draws them into files where there is none.</summary>
         Public Sub EndDoc()
-            Dim pageIndex As Integer = 0
-            Dim doc As New PrintDocument()
-            doc.DefaultPageSettings.Landscape = (Orientation = PrinterObjectConstants.vbPRORLandscape)
-            AddHandler doc.PrintPage,
-                Sub(sender As Object, e As PrintPageEventArgs)
-                    e.Graphics.PageUnit = GraphicsUnit.Point
-                    For Each it As Item In mPages(pageIndex)
-                        e.Graphics.DrawString(it.Text, it.Font, Brushes.Black, (it.X + 720) / 20, (it.Y + 720) / 20, StringFormat.GenericTypographic)
-                    Next
-                    pageIndex += 1
-                    e.HasMorePages = pageIndex < mPages.Count
-                End Sub
-
-            Dim preview As PreviewPrintController = Nothing
-            If PrinterSettings.InstalledPrinters.Count = 0 Then
-                preview = New PreviewPrintController()
-                doc.PrintController = preview
-            End If
-            doc.Print()
-
             LastPages.Clear()
-            If preview IsNot Nothing Then
-                Dim n As Integer = 0
-                For Each p As PreviewPageInfo In preview.GetPreviewPageInfo()
-                    n += 1
-                    Dim name As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "TorteRio_print_page" & n & ".png")
-                    Using bmp As New Bitmap(p.PhysicalSize.Width, p.PhysicalSize.Height), g As Graphics = Graphics.FromImage(bmp)
+            If HasPrinter Then
+                Dim pageIndex As Integer = 0
+                Dim doc As New PrintDocument()
+                doc.DefaultPageSettings.Landscape = (Orientation = PrinterObjectConstants.vbPRORLandscape)
+                AddHandler doc.PrintPage,
+                    Sub(sender As Object, e As PrintPageEventArgs)
+                        DrawPage(e.Graphics, pageIndex)
+                        pageIndex += 1
+                        e.HasMorePages = pageIndex < mPages.Count
+                    End Sub
+                doc.Print()
+            Else
+                For n As Integer = 0 To mPages.Count - 1
+                    Dim name As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "TorteRio_print_page" & (n + 1) & ".png")
+                    ' 96 dots an inch: a twip is 1/15 of a dot.
+                    Using bmp As New Bitmap(Width \ 15, Height \ 15), g As Graphics = Graphics.FromImage(bmp)
                         g.Clear(Color.White)
-                        g.DrawImage(p.Image, 0, 0, bmp.Width, bmp.Height)
+                        DrawPage(g, n)
                         bmp.Save(name, Imaging.ImageFormat.Png)
                     End Using
                     LastPages.Add(name)

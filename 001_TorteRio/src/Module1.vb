@@ -190,15 +190,11 @@ l01:
                         End If
 
                         Total = position(pos) + 1
-                        ' When no tab follows, this is the last field. It is cut to 140 characters
-                        ' when it holds no space, and a space is kept after it.
+                        ' When no tab follows, this is the last field. It is cut to 140 characters,
+                        ' and a space is kept after it.
                         If position(pos) > 0 And InStr(Total, mainForm.AccountsFile.Items(j), Chr(9)) <= 0 Then
                             ' δημιουργείται το τελευταίο πεδίο της γραμμής
-                            If InStr(Total, mainForm.AccountsFile.Items(j), Chr(32)) > 0 Then
-                                i = Total + InStr(Total, mainForm.AccountsFile.Items(j), Chr(32))
-                            Else
-                                i = Total + 140
-                            End If
+                            i = Total + 140
                             sAcName = Mid(mainForm.AccountsFile.Items(j), Total, i - Total)
                             s = s & Chr(9) & LTrim(RTrim(sAcName)) & Chr(32)
                             ' For types 00 and 02 opened from a .txt file, a row with fewer than
@@ -252,14 +248,13 @@ l01:
         ' written above stays on disk, and FileSaved becomes False.
         If gFile.ErrorCode Then
         Else
-            ' Replace is case-sensitive here, so only a lowercase ".txt" becomes ".xml". With any
-            ' other spelling, the XML is written to the same path as the text file.
-            FileOpen(FileNumber, Replace(mainForm.CommonDialog1Save.FileName, ".txt", ".xml"), OpenMode.Output)
+            ' The XML is written beside the text file, ".txt" becoming ".xml" in any case.
+            FileOpen(FileNumber, Replace(mainForm.CommonDialog1Save.FileName, ".txt", ".xml", 1, -1, CompareMethod.Text), OpenMode.Output)
             Dim a = System.Text.Encoding.UTF8.GetString(bytes)
             Dim sStreamData As String = Mid(a, 2)
             PrintLine(FileNumber, sStreamData)
             FileClose(FileNumber)
-            MsgBox("To αρχείο αποθηκεύτηκε στήν διαδρομή: " & vbCr & Replace(mainForm.CommonDialog1Save.FileName, ".txt", ".xml"), MsgBoxStyle.Information, "Επιτυχημένη ενέργεια")
+            MsgBox("To αρχείο αποθηκεύτηκε στήν διαδρομή: " & vbCr & Replace(mainForm.CommonDialog1Save.FileName, ".txt", ".xml", 1, -1, CompareMethod.Text), MsgBoxStyle.Information, "Επιτυχημένη ενέργεια")
             Cursor.Current = Cursors.Arrow
             FileSaved = True
             Files_Location = CurDir()
@@ -386,9 +381,9 @@ errorproc:
                 If Mid(AccountNumber, 16, 2) <> "00" Then Return False
 
             Case "20", "21", "22" 'Πληρωμές ΦΠΑ, ΙΚΑ, ΟΑΕΕ
-                ' For types 20, 21 and 22 the account must carry "00" at characters 4-5 and a type
-                ' listed in payments_account_types_debit.
-                If Mid(AccountNumber, 4, 2) <> "00" Then Return False
+                ' For types 20, 21 and 22 the account must carry "00" as currency, just before the
+                ' type, and a type listed in payments_account_types_debit.
+                If Mid(AccountNumber, i - 2, 2) <> "00" Then Return False
                 tLocalAccounts = System.Configuration.ConfigurationManager.AppSettings("payments_account_types_debit")
                 If InStr(1, tLocalAccounts, Mid(AccountNumber, i, 4)) = 0 Then Return False
         End Select
@@ -814,7 +809,7 @@ errorproc:
 
                             mainForm.CreditAccount.Text = Mid(InputFile, 1, 27)
                             mainForm.Total.Text = Mid(InputFile, (j + 1), 3)
-                            sPerirgrafh = String.Format(Mid(InputFile, (i + 1), 10), "dd/mm/yyyy") & " " 'Ημερομηνία μεταφοράς
+                            sPerirgrafh = String.Format(Mid(InputFile, (i + 1), 10), "dd/mm/yyyy") 'Ημερομηνία μεταφοράς
                             If sTransferType = "21" Then
                                 mainForm.cmbperiod.Text = periodres ' Μισθολογική περίοδος.
                                 mainForm.cmbyear.Text = yearres 'Έτος.
@@ -893,9 +888,9 @@ errorproc:
 
                         k = InStr(j + 1, InputFile, Chr(9))
                         l = InStr(k + 1, InputFile, Chr(9))
-                        ' Without a fourth tab the message field is absent, and l is set to the
-                        ' end of the line so the beneficiary reason runs to the end.
-                        If l = 0 Then l = Len(InputFile)
+                        ' Without a fourth tab the message field is absent, and l is set just past
+                        ' the end of the line so the beneficiary reason runs to the end.
+                        If l = 0 Then l = Len(InputFile) + 1
 
                         'ελέγχει αν είναι local η' iban ο πιστούμενος λογαριασμός
 
@@ -1011,8 +1006,8 @@ errorproc:
                         ' Μήνυμα προς δικαιούχο
 
                         If l > 0 Then
-                            If Not (IsDBNull(Mid(InputFile, (l + 1), Len(InputFile) - l)) OrElse LTrim(RTrim(Mid(InputFile, (l + 1), Len(InputFile) - l))) = "") Then
-                                dcammount = dcammount & vbTab & LTrim(RTrim(Mid(InputFile, (l + 1), (Len(InputFile) - l - 1)))) _
+                            If Not (IsDBNull(Mid(InputFile, (l + 1))) OrElse LTrim(RTrim(Mid(InputFile, (l + 1)))) = "") Then
+                                dcammount = dcammount & vbTab & LTrim(RTrim(Mid(InputFile, (l + 1)))) _
                                     & Space(140 - Len(LTrim(RTrim(Mid(InputFile, (l - 1), 140)))))
                             Else
                                 dcammount = dcammount & Space(140) & vbTab
@@ -1045,6 +1040,7 @@ errorproc:
                             InputFile = InputFile.Replace(Mid(InputFile, 1, 15), IBANUtils.GetIbanAccount(IBANUtils.CountryMode.GR, IBANUtils.BankMode.GalroTor, Mid(InputFile, 1, 15)))
                             i += 12
                             j += 12
+                            If k > 0 Then k += 12
                             accountToTalAmount = CheckAccountFromAndTo(mainForm.CreditAccount.Text, Mid(InputFile, 1, 27), 0)
                         Else
                             accountToTalAmount = CheckAccountFromAndTo(mainForm.CreditAccount.Text, Mid(InputFile, 1, 27), 0)
@@ -1093,7 +1089,7 @@ errorproc:
                             Case "04"
                                 If k > 0 Then
                                     If Not (IsDBNull(Mid(InputFile, (j + 1), (k - j) - 1)) OrElse LTrim(RTrim(Mid(InputFile, (j + 1), (k - j) - 1))) = "") Then
-                                        dcammount = dcammount & vbTab & Mid(InputFile, (j + 1), (k - j) - 1) & Space(140 - Len(Mid(InputFile, (j + 1), (k - j) - 1)))
+                                        dcammount = dcammount & vbTab & Mid(InputFile, (j + 1), (k - j) - 1) & Space(20 - Len(Mid(InputFile, (j + 1), (k - j) - 1)))
                                     Else
                                         dcammount = dcammount & Space(20) & vbTab
                                     End If
@@ -1404,9 +1400,8 @@ errorproc:
 
         End If
 
-        ' Val stops at the first character it cannot read. Text starting with a letter therefore
-        ' gives 0 and is refused, and so does "0,50", whose whole part is 0.
-        If Val(mainForm.Amount.Text) = 0 Then
+        ' Text that is not a number, or a zero amount, is refused; "0,50" passes.
+        If Not IsNumeric(mainForm.Amount.Text) OrElse CDbl(mainForm.Amount.Text) = 0 Then
             MsgBox("Το ποσό δεν μπορεί να είναι κενό,μηδέν ή να περιέχει χαρακτήρες!", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
             Return False
         End If
@@ -1580,7 +1575,7 @@ errorproc:
                 mainForm.Labeldate1.Visible = True
                 mainForm.Labeldate2.Visible = True
                 mainForm.TransferDate.Visible = True
-                mainForm.TransferDate.Text = String.Format(Now.AddDays(1), "dd/mm/yyyy")
+                mainForm.TransferDate.Text = Format(Now.AddDays(1), "dd/MM/yyyy")
                 mainForm.TransferDate.MinDate = String.Format(Now.AddDays(1).Day & "/" & Now.AddDays(1).Month & "/" & Now.AddDays(1).Year, "dd/mm/yyyy")
                 mainForm.LabelToAccount.Text = "Σε λογαριασμό:"
                 mainForm.Labeltochange.Text = "Αιτιολογία για καταθέτη"
@@ -1610,7 +1605,7 @@ errorproc:
                 mainForm.Labeldate1.Visible = True
                 mainForm.Labeldate2.Visible = True
                 mainForm.TransferDate.Visible = True
-                mainForm.TransferDate.Text = String.Format(Now.AddDays(1), "dd/mm/yyyy")
+                mainForm.TransferDate.Text = Format(Now.AddDays(1), "dd/MM/yyyy")
 
                 mainForm.TransferDate.MinDate = String.Format(Now.AddDays(1).Day & "/" & Now.AddDays(1).Month & "/" & Now.AddDays(1).Year, "dd/mm/yyyy")
                 mainForm.LabelToAccount.Text = "Κωδικός Πληρωμής OAEE:"
@@ -1639,7 +1634,7 @@ errorproc:
                 mainForm.Labeldate2.Visible = True
                 mainForm.TransferDate.Visible = True
                 mainForm.ReasonFrom.TextAlign = HorizontalAlignment.Left
-                mainForm.TransferDate.Text = String.Format(Now.AddDays(1), "dd/mm/yyyy")
+                mainForm.TransferDate.Text = Format(Now.AddDays(1), "dd/MM/yyyy")
                 mainForm.TransferDate.MinDate = String.Format(Now.AddDays(1).Day & "/" & Now.AddDays(1).Month & "/" & Now.AddDays(1).Year, "dd/mm/yyyy")
                 mainForm.LabelToAccount.Text = "ΑΦΜ:"
                 mainForm.DebitAccount.MaxLength = 9
@@ -1668,7 +1663,7 @@ errorproc:
 
                 mainForm.Labeldate2.Visible = True
                 mainForm.TransferDate.Visible = True
-                mainForm.TransferDate.Text = String.Format(Now.AddDays(1), "dd/mm/yyyy")
+                mainForm.TransferDate.Text = Format(Now.AddDays(1), "dd/MM/yyyy")
 
                 mainForm.TransferDate.MinDate = String.Format(Now.AddDays(1).Day & "/" & Now.AddDays(1).Month & "/" & Now.AddDays(1).Year, "dd/mm/yyyy")
                 mainForm.LabelToAccount.Text = "ΑΦΜ:"
@@ -1977,6 +1972,9 @@ LABELERROR:
         x(13) = "Δώρο Πάσχα"
         x(14) = "Επίδομα Αδείας"
         x(15) = "Δώρο Χριστουγέννων"
+        ' Κλείσιμο αρχείου ξανατρέχει τη Main: τα combos γεμίζουν από την αρχή.
+        mainForm.cmbperiod.Items.Clear()
+        mainForm.cmbyear.Items.Clear()
         For i = 1 To 15
             ' Entry 14 is not added to the list, though resolve still maps it in both directions.
             If i <> 14 Then

@@ -18,7 +18,6 @@ Partial Friend Class ShowFile
         Dim maxlines As Integer
         Dim copies As Short
         Dim LastLine As String
-        Dim varLandscape As Boolean
         Dim oPrinter As New Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6.Printer
         Dim LengthOfMessage As Integer
         Dim txt As String
@@ -34,7 +33,6 @@ Partial Friend Class ShowFile
         copies = CommonDialog2Print.PrinterSettings.Copies
         ' Landscape is forced after the dialog closes, whatever the user chose in it.
         CommonDialog2Print.PrinterSettings.DefaultPageSettings.Landscape = True
-        varLandscape = CommonDialog2Print.PrinterSettings.DefaultPageSettings.Landscape
 
         oPrinter.Orientation = PrinterObjectConstants.vbPRORLandscape
 
@@ -89,15 +87,15 @@ Partial Friend Class ShowFile
                         oPrinter.Print(Chr(10))
 
                         If FileSaved = True Then
-                            LengthOfMessage = VB.Len("Αρχείο: " & CommonDialog1Open.FileName)
+                            LengthOfMessage = VB.Len("Αρχείο: " & SelectedFileName)
                             If LengthOfMessage > maxcols Then
                                 CountLines = CountLines + 2
                                 ' A name longer than maxcols is split roughly in half at the
                                 ' middle of its length and printed on two lines, adding 2 to the
                                 ' line count.
-                                txt = "Αρχείο: " & VB.Mid(CommonDialog1Open.FileName, 1, CInt(LengthOfMessage / 2)) & Chr(10) & VB.Mid(CommonDialog1Open.FileName, CInt(LengthOfMessage / 2), CInt(LengthOfMessage / 2))
+                                txt = "Αρχείο: " & VB.Mid(SelectedFileName, 1, CInt(LengthOfMessage / 2)) & Chr(10) & VB.Mid(SelectedFileName, CInt(LengthOfMessage / 2) + 1)
                             Else
-                                txt = "Αρχείο: " & CommonDialog1Open.FileName
+                                txt = "Αρχείο: " & SelectedFileName
                             End If
                         Else
                             txt = "Αρχείο: Δεν έχει αποθηκευτεί στον δίσκο"
@@ -238,13 +236,12 @@ ErrHandler:
         If Not eventArgs.KeyChar = "g" And Not eventArgs.KeyChar = "r" And Not eventArgs.KeyChar = "R" And Not eventArgs.KeyChar = "G" Then
             KeyAscii = NumericOnly(KeyAscii)
         End If
-        eventArgs.KeyChar = Chr(KeyAscii)
+        ' The key is upper-cased as it is typed, so "gr" comes in as "GR".
+        eventArgs.KeyChar = UCase(Chr(KeyAscii))
         ' Handled stops the rejected key from reaching the box.
         If KeyAscii = 0 Then
             eventArgs.Handled = True
         End If
-        ' The box is upper-cased after every key press.
-        CreditAccount.Text = CreditAccount.Text.ToUpper
     End Sub
 	Private Sub DebitAccount_KeyPress(eventSender As System.Object, eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles DebitAccount.KeyPress
 		Dim KeyAscii As Short = CShort(Asc(eventArgs.KeyChar))
@@ -409,7 +406,8 @@ ErrHandler:
             .ShowReadOnly = False
             .CheckPathExists = True
             .CheckPathExists = True
-            .ShowDialog()
+            ' Cancel loads nothing.
+            If .ShowDialog() <> DialogResult.OK Then Exit Sub
         End With
 
 
@@ -503,6 +501,65 @@ ErrHandler:
         Header = SaveHeader()
         WriteFile()
         If FileSaved Then ConvertedSource = False
+    End Sub
+
+    Public Sub mnuOpenFileALPHALINEItemSalary_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles mnuOpenFileALPHALINEItemSalary.Click
+        OpenFileAs("02", "", "02")
+    End Sub
+    Public Sub mnuOpenFileALPHALINEItemSuppliers_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles mnuOpenFileALPHALINEItemSuppliers.Click
+        OpenFileAs("03", "", "03")
+    End Sub
+    Public Sub mnuOpenFileALPHALINEOtherDirect_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles mnuOpenFileALPHALINEOtherDirect.Click
+        OpenFileAs("00", "", "00")
+    End Sub
+    Public Sub mnuOpenFileALPHALINEOtherSelectedDate_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles mnuOpenFileALPHALINEOtherSelectedDate.Click
+        OpenFileAs("04", "", "04")
+    End Sub
+    ' Αρχείο δισκέτας: κωδικός υπηρεσίας 199 για μισθοδοσία, 401 για προμηθευτές.
+    Public Sub mnuOpenFileFTPItemSalary_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles mnuOpenFileFTPItemSalary.Click
+        OpenFileAs("02", "199", "")
+    End Sub
+    Public Sub mnuOpenFileFTPItemSuppliers_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles mnuOpenFileFTPItemSuppliers.Click
+        OpenFileAs("03", "401", "")
+    End Sub
+
+    ' Διαγραφή της επιλεγμένης γραμμής.
+    Private Sub RemoveFromFile_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles RemoveFromFile.Click
+        On Error GoTo RemoveError
+        Dim Line As Integer = AccountsFile.SelectedIndex
+        If Line = -1 Then
+            MsgBox("Πρέπει πρώτα να επιλέξετε την γραμμή που θέλετε να μεταβληθεί ", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Αποτυχημένη ενέργεια")
+            Exit Sub
+        End If
+        ' AccountsFile and Amounts are parallel lists: the row leaves both at the same index.
+        AccountsFile.Items.RemoveAt(Line)
+        Amounts.Items.RemoveAt(Line)
+        counter = counter - 1
+        FindTotals()
+        DebitAccount.Text = ""
+        ReasonTo.Text = ""
+        Amount.Text = ""
+        REMITTANCEtxt.Text = ""
+        FileSaved = False
+        Exit Sub
+RemoveError:
+        MsgBox(Err.Number & ":" & Err.Description, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Γενικό Σφάλμα!")
+    End Sub
+
+    Private Sub REMITTANCEtxt_KeyPress(eventSender As System.Object, eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles REMITTANCEtxt.KeyPress
+        ' A tab would split the saved row into more fields and a line break into two rows.
+        Dim KeyAscii As Short = CShort(AscW(eventArgs.KeyChar))
+        If KeyAscii = 9 Or KeyAscii = 10 Or KeyAscii = 13 Then
+            eventArgs.Handled = True
+        End If
+    End Sub
+
+    ' Οδηγίες χρήσης: το εγχειρίδιο (PDF) δίπλα στο πρόγραμμα.
+    Public Sub mnuHelpPdf_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles mnuHelpPdf.Click
+        Dim manual As String = System.IO.Path.Combine(My.Application.Info.DirectoryPath, "Manual.pdf")
+        If ShellExecute(0, "open", manual, "", "", 1) <= 32 Then
+            MsgBox("Δεν ήταν δυνατό να ανοίξουν οι οδηγίες χρήσης: " & manual, MsgBoxStyle.Critical, "Γενικό Σφάλμα!")
+        End If
     End Sub
 
     Public Sub mnuCreateFileItemTEBE_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles mnuCreateFileItemTEBE.Click

@@ -98,4 +98,42 @@ Public Class FileTests
         Assert.Contains(ProgramRun.Messages, Function(m) m.Contains("Στο αρχείο δεν μπόρεσε να φορτωθεί η παρακάτω γραμμή") AndAlso m.EndsWith(vbCr & "2"))
         Assert.Contains(ProgramRun.Messages, Function(m) m.Contains("Το αρχείο που επιλέξατε δεν είναι τύπου Πληρωμής Προμηθευτών"))
     End Sub
+
+    <Fact>
+    Public Sub OpenKeepsTheWholeReasonAndMessage()
+        Dim txt As String = IO.Path.Combine(Folder, "reasons.txt")
+        IO.File.WriteAllText(txt, Payer & vbTab & "02" & vbTab & "0002" & vbCrLf &
+                             "GR9001401000100002000000003" & vbTab & "150,00" & vbTab & "A" & vbTab & "ΙΑΝΟΥΑΡΙΟΣ" & vbTab & "Message one" & vbCrLf &
+                             "100002000000004" & vbTab & "75,5" & vbTab & "MISTHOS" & vbTab & "FEB" & vbCrLf)
+        ProgramRun.Run(Sub()
+                           ProgramRun.NextFile = txt
+                           mainForm.mnuOpenFileItemSalary.PerformClick()
+                           mainForm.AccountsFile.SelectedIndex = 0
+                           Assert.Equal("ΙΑΝΟΥΑΡΙΟΣ", mainForm.ReasonTo.Text)
+                           Assert.Equal("Message one", mainForm.REMITTANCEtxt.Text)
+                           mainForm.AccountsFile.SelectedIndex = 1
+                           Assert.Equal("GR6301401000100002000000004", mainForm.DebitAccount.Text)
+                           Assert.Equal("75,50", mainForm.Amount.Text)
+                           Assert.Equal("FEB", mainForm.ReasonTo.Text)
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DatedFileOpensWithItsDateAndRemittance()
+        Dim txt As String = IO.Path.Combine(Folder, "dated.txt")
+        Dim day As String = Format(Now.AddDays(2), "dd/MM/yyyy")
+        IO.File.WriteAllText(txt, "100002101000001" & vbTab & day & vbTab & "0002" & vbCrLf &
+                             "100002000000003" & vbTab & "10,00" & vbTab & "REASON04" & vbTab & "Remittance text here" & vbCrLf &
+                             "GR6301401000100002000000004" & vbTab & "20,00" & vbTab & "REASON2" & vbCrLf)
+        ProgramRun.Run(Sub()
+                           ProgramRun.NextFile = txt
+                           mainForm.mnuOpenFileItemSelectedDate.PerformClick()
+                           Assert.Equal(2, mainForm.AccountsFile.Items.Count)
+                           Assert.Equal(Now.AddDays(2).Date, mainForm.TransferDate.Value.Date)
+                           mainForm.AccountsFile.SelectedIndex = 0
+                           Assert.Equal("GR9001401000100002000000003", mainForm.DebitAccount.Text)
+                           Assert.Equal("REASON04", mainForm.ReasonFrom.Text)
+                           Assert.Equal("Remittance text here", mainForm.REMITTANCEtxt.Text)
+                       End Sub)
+    End Sub
 End Class
