@@ -67,10 +67,9 @@ Public Class Camt055File
                 txinfo.CancellationId = Me.GetXMLNodeValue(txnode, ns, "CxlId")
                 txinfo.OriginalInstructionId = Me.GetXMLNodeValue(txnode, ns, "OrgnlInstrId")
                 txinfo.OriginalEndToEndId = Me.GetXMLNodeValue(txnode, ns, "OrgnlEndToEndId")
-                ' Prefixing "0" makes an empty amount parse as 0 ("12.50" becomes "012.50"). CDbl
-                ' uses the current culture, so the decimal separator it accepts depends on the
-                ' machine.
-                txinfo.OriginalInstructedAmount = CDbl("0" & Me.GetXMLNodeValue(txnode, ns, "OrgnlInstdAmt").Trim())
+                ' Prefixing "0" makes an empty amount parse as 0; the XML decimal point becomes the
+                ' comma the current culture reads ("12.50" becomes "012,50").
+                txinfo.OriginalInstructedAmount = CDbl("0" & Me.GetXMLNodeValue(txnode, ns, "OrgnlInstdAmt").Trim().Replace(".", ","))
                 txinfo.OriginalRequestedExecutionDate = Me.GetXMLNodeValue(txnode, ns, "OrgnlReqdExctnDt")
                 txinfo.CancellationReasonInfoOriginator = Me.GetXMLNodeValue(txnode, ns, "CxlRsnInf/Orgtr/Nm")
                 txinfo.CancellationReasonInfoReasonCode = Me.GetXMLNodeValue(txnode, ns, "CxlRsnInf/Rsn/Cd")
@@ -81,6 +80,7 @@ Public Class Camt055File
                 txinfo.OriginalTxRefDebtorAgentBIC = Me.GetXMLNodeValue(txnode, ns, "OrgnlTxRef/DbtrAgt/FinInstnId/BICFI")
                 txinfo.OriginalTxRefCreditorAgentBIC = Me.GetXMLNodeValue(txnode, ns, "OrgnlTxRef/CdtrAgt/FinInstnId/BICFI")
                 txinfo.OriginalTxRefCreditorAccount = Me.GetXMLNodeValue(txnode, ns, "OrgnlTxRef/CdtrAcct/Id/IBAN")
+                txinfo.OriginalTxRefDebtorAccount = Me.GetXMLNodeValue(txnode, ns, "OrgnlTxRef/DbtrAcct/Id/IBAN")
                 outfile.TransactionInformation.Add(txinfo)
             Next
             ' Appends to the existing list. Calling ProcessFile twice on the same instance
@@ -208,8 +208,6 @@ Public Class Camt055File
                 sb.Append("</Dbtr>")
                 sb.Append("<DbtrAcct>")
                 sb.Append("<Id>")
-                ' ProcessFile never fills OriginalTxRefDebtorAccount. After a plain load and save,
-                ' this element holds only what a caller set.
                 sb.Append("<IBAN>" & txinfo.OriginalTxRefDebtorAccount.XMLSanitize & "</IBAN>")
                 sb.Append("</Id>")
                 sb.Append("</DbtrAcct>")

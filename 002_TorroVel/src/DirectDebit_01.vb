@@ -123,7 +123,7 @@ Public Class DirectDebit_01 : Inherits Record
 
         strOutput += mRecType.ToString.PadLeft(1, "0")
         strOutput += mBranchCode.ToString.PadLeft(3, "0")
-        strOutput += mCompanyAccount.PadRight(27, " ")
+        strOutput += mCompanyAccount.PadLeft(15, "0")
         strOutput += mContractID.PadRight(22, " ")
         strOutput += mCustName.PadRight(20, " ")
         strOutput += mCustSurnameCompanyName.PadRight(20, " ")

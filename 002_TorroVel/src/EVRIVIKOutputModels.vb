@@ -661,9 +661,9 @@ Partial Public Class EVRIVIKOutputIBANFile
                 objEVRIVIK_02.CreditAccount = IbanUtils.GetLocalAccount(IbanUtils.CountryMode.GR, IbanUtils.BankMode.AlphaBank, mEVRIVIKOutputIBAN_02.CreditAccount)
                 objEVRIVIK_02.CreditAmount = mEVRIVIKOutputIBAN_02.CreditAmount
                 objEVRIVIK_02.ReasonIndicator = mEVRIVIKOutputIBAN_02.ReasonIndicator
-                objEVRIVIK_02.Filler1 = mEVRIVIKOutputIBAN_02.Filler1
+                objEVRIVIK_02.Filler1 = mEVRIVIKOutputIBAN_02.Filler2
                 objEVRIVIK_02.Reason = mEVRIVIKOutputIBAN_02.Reason
-                objEVRIVIK_02.Filler2 = mEVRIVIKOutputIBAN_02.Filler2
+                objEVRIVIK_02.Filler2 = mEVRIVIKOutputIBAN_02.Filler3
                 lstOutput.Add(objEVRIVIK_02.Serialize())
             Next
         Next

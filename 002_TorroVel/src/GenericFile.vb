@@ -306,8 +306,18 @@ Public Class GenericFile
                         file = New EVRIVIKFile
                         SourceFileType = FileType.EVRIVIK
                     End If
+                Case FileType.EVRIVIKOutput
+                    file = New EVRIVIKOutputFile
                 Case FileType.EVRIVIKOutputIBAN
                     file = New EVRIVIKOutputIBANFile
+                Case FileType.AwardRecall
+                    file = New AwardRecallFile
+                Case FileType.AwardRecallIBAN
+                    file = New AwardRecallIBANFile
+                Case FileType.Pain008
+                    file = New Pain008File
+                Case FileType.Camt055
+                    file = New Camt055File
                 Case FileType.TRIBAN
                     file = New TRIBANFile
                 Case FileType.DirectDebit

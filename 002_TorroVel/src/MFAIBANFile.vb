@@ -155,9 +155,9 @@ Partial Public Class MFAIBANFile : Inherits File
                 objNewEVRIVIK_02.CreditAccount = IbanUtils.GetLocalAccount(IbanUtils.CountryMode.GR, IbanUtils.BankMode.AlphaBank, objEVRIVIK_02.CreditAccount)
                 objNewEVRIVIK_02.CreditAmount = objEVRIVIK_02.CreditAmount
                 objNewEVRIVIK_02.ReasonIndicator = objEVRIVIK_02.ReasonIndicator
-                objNewEVRIVIK_02.Filler1 = objEVRIVIK_02.Filler1
+                objNewEVRIVIK_02.Filler1 = objEVRIVIK_02.Filler2
                 objNewEVRIVIK_02.Reason = objEVRIVIK_02.Reason
-                objNewEVRIVIK_02.Filler2 = objEVRIVIK_02.Filler2
+                objNewEVRIVIK_02.Filler2 = objEVRIVIK_02.Filler3
 
                 lstEVRIVIK.Add(objNewEVRIVIK_02.Serialize)
 

@@ -82,7 +82,7 @@ Public Class Pain001File
             End If
 
             If GetXMLNodeValue(xPaymentInformation, nsPain001, "CtrlSum") IsNot Nothing Then
-                objPaymentInformation.ControlSum = GetXMLNodeValue(xPaymentInformation, nsPain001, "CtrlSum")
+                objPaymentInformation.ControlSum = GetXMLNodeValue(xPaymentInformation, nsPain001, "CtrlSum").Replace(".", ",")
             End If
 
             If GetXMLNodeValue(xPaymentInformation, nsPain001, "PmtTpInf/LclInstrm/Cd") IsNot Nothing Then
@@ -129,12 +129,12 @@ Public Class Pain001File
                     objCreditTransferTransInfo.CreditorName = GetXMLNodeValue(xCreditTransferTransInfo, nsPain001, "Cdtr/Nm")
                 End If
 
-                If GetXMLNodeValue(xCreditTransferTransInfo, nsPain001, "Id/OrgId/BICOrBEI") IsNot Nothing Then
-                    objCreditTransferTransInfo.OrgIdBICOrBEI = GetXMLNodeValue(xCreditTransferTransInfo, nsPain001, "Id/OrgId/BICOrBEI")
+                If GetXMLNodeValue(xCreditTransferTransInfo, nsPain001, "Cdtr/Id/OrgId/BICOrBEI") IsNot Nothing Then
+                    objCreditTransferTransInfo.OrgIdBICOrBEI = GetXMLNodeValue(xCreditTransferTransInfo, nsPain001, "Cdtr/Id/OrgId/BICOrBEI")
                 End If
 
-                If GetXMLNodeValue(xCreditTransferTransInfo, nsPain001, "Id/OrgId/Othr") IsNot Nothing Then
-                    objCreditTransferTransInfo.OrgIdOther = GetXMLNodeValue(xCreditTransferTransInfo, nsPain001, "Id/OrgId/Othr")
+                If GetXMLNodeValue(xCreditTransferTransInfo, nsPain001, "Cdtr/Id/OrgId/Othr/Id") IsNot Nothing Then
+                    objCreditTransferTransInfo.OrgIdOther = GetXMLNodeValue(xCreditTransferTransInfo, nsPain001, "Cdtr/Id/OrgId/Othr/Id")
                 End If
 
                 objCreditTransferTransInfo.CreditAccount = GetXMLNodeValue(xCreditTransferTransInfo, nsPain001, "CdtrAcct/Id/IBAN")

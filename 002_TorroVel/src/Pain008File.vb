@@ -55,9 +55,10 @@ Public Class Pain008File
 		' The leading "0" turns an empty result into 0 instead of a conversion error. For example,
 		' "12" becomes "012", which converts to 12.
 		Me.GroupHeader.NumberOfTxons = CInt("0" & Me.GetXMLNodeValue(pain008.Root, NamespacePain_008_001_02, "CstmrDrctDbtInitn/GrpHdr/NbOfTxs"))
-		' ControlSum and SchemeNameProprietary are not read here. They keep their defaults unless
-		' set before saving.
-		Me.GroupHeader.initiatingPartyOtherId = Me.GetXMLNodeValue(pain008.Root, NamespacePain_008_001_02, "CstmrDrctDbtInitn/GrpHdr/InitgPty/Id/OrgId/Othr/Id")
+		' The XML decimal point becomes the comma the current culture reads.
+		Me.GroupHeader.ControlSum = CDbl(("0" & Me.GetXMLNodeValue(pain008.Root, NamespacePain_008_001_02, "CstmrDrctDbtInitn/GrpHdr/CtrlSum")).Replace(".", ","))
+		Me.GroupHeader.initiatingPartyOtherId = Me.GetXMLNodeValue(pain008.Root, NamespacePain_008_001_02, "CstmrDrctDbtInitn/GrpHdr/InitgPty/Id/PrvtId/Othr/Id")
+		Me.GroupHeader.SchemeNameProprietary = Me.GetXMLNodeValue(pain008.Root, NamespacePain_008_001_02, "CstmrDrctDbtInitn/GrpHdr/InitgPty/Id/PrvtId/Othr/SchmeNm/Prtry")
 
 		'Payment Info 
 		For Each xPaymentInfo As XElement In pain008.Root.Descendants(NamespacePain_008_001_02 + "PmtInf")
@@ -82,7 +83,7 @@ Public Class Pain008File
 				DirectDebitTxonInfo.PaymentInstructionId = Me.GetXMLNodeValue(xTxonInfo, NamespacePain_008_001_02, "PmtId/InstrId")
 				DirectDebitTxonInfo.PaymentEndToEndId = Me.GetXMLNodeValue(xTxonInfo, NamespacePain_008_001_02, "PmtId/EndToEndId")
 				' Same "0" prefix as the count, so an empty amount becomes 0.
-				DirectDebitTxonInfo.InstructedAmount = CDbl("0" & Me.GetXMLNodeValue(xTxonInfo, NamespacePain_008_001_02, "InstdAmt"))
+				DirectDebitTxonInfo.InstructedAmount = CDbl("0" & Me.GetXMLNodeValue(xTxonInfo, NamespacePain_008_001_02, "InstdAmt").Replace(".", ","))
 				DirectDebitTxonInfo.MandateId = Me.GetXMLNodeValue(xTxonInfo, NamespacePain_008_001_02, "DrctDbtTx/MndtRltdInf/MndtId")
 				DirectDebitTxonInfo.DateOfSignature = Me.GetXMLNodeValue(xTxonInfo, NamespacePain_008_001_02, "DrctDbtTx/MndtRltdInf/DtOfSgntr")
 				DirectDebitTxonInfo.AmendmentIndicator = Me.GetXMLNodeValue(xTxonInfo, NamespacePain_008_001_02, "DrctDbtTx/MndtRltdInf/AmdmntInd")

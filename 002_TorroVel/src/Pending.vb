@@ -65,24 +65,3 @@ Public Class AwardRecallIBAN_02
     Public Property TotalRecords As Long
     Public Property Filler As String
 End Class
-
-Partial Public Class EVRIVIKFile
-    Private Function GetPain001() As Byte()
-        Throw New NotImplementedException("EVRIVIKFile.GetPain001: TorroVel: pain.001 from EVRIVIK, MFAIBAN, TRIBAN and EVRIVIKOutputIBAN, and the classes Convert doesn't reach")
-    End Function
-End Class
-Partial Public Class MFAIBANFile
-    Private Function GetPain001() As Byte()
-        Throw New NotImplementedException("MFAIBANFile.GetPain001: TorroVel: pain.001 from EVRIVIK, MFAIBAN, TRIBAN and EVRIVIKOutputIBAN, and the classes Convert doesn't reach")
-    End Function
-End Class
-Partial Public Class TRIBANFile
-    Private Function GetPain001() As Byte()
-        Throw New NotImplementedException("TRIBANFile.GetPain001: TorroVel: pain.001 from EVRIVIK, MFAIBAN, TRIBAN and EVRIVIKOutputIBAN, and the classes Convert doesn't reach")
-    End Function
-End Class
-Partial Public Class EVRIVIKOutputIBANFile
-    Private Function GetPain001() As Byte()
-        Throw New NotImplementedException("EVRIVIKOutputIBANFile.GetPain001: TorroVel: pain.001 from EVRIVIK, MFAIBAN, TRIBAN and EVRIVIKOutputIBAN, and the classes Convert doesn't reach")
-    End Function
-End Class

@@ -218,8 +218,8 @@ Partial Public Class TRIBANFile
         End With
 
         camtFile.ControlData = New ControlData
-        ' Summed only over the 700 trailers of the first 200 record.
-        camtFile.ControlData.NumberOfTxons = CType(TRIBAN_200(0).TRIBAN_300.Select(Function(r) r.TRIBAN_700.TotalRecords).Sum(), Integer)
+        ' Summed over the 700 trailers of every 200 record.
+        camtFile.ControlData.NumberOfTxons = CType(TRIBAN_200.SelectMany(Function(c) c.TRIBAN_300).Select(Function(r) r.TRIBAN_700.TotalRecords).Sum(), Integer)
 
         ' Counts groups over the whole file and is incremented before use, so the first group's
         ' suffix is "001".
@@ -332,6 +332,12 @@ Partial Public Class TRIBANFile
 
                         .CancellationReasonInfoOriginator = "NOTPROVIDED"
 
+                        If triban_400Ent.BICReceptionBank.Trim = String.Empty Then
+                            .OriginalTxRefCreditorAgentBIC = GetBICCode(triban_400Ent.ReceptionBank)
+                        Else
+                            .OriginalTxRefCreditorAgentBIC = triban_400Ent.BICReceptionBank.Trim
+                        End If
+
                         If Not .OriginalTxRefCreditorAgentBIC Is Nothing Then
                             If .OriginalTxRefCreditorAgentBIC.Trim = "CRBAGRAAXXX" Then
                                 .OriginalTxRefRemittanceInfo = triban_400Ent.RemittanceInfo.Trim
@@ -343,7 +349,7 @@ Partial Public Class TRIBANFile
                         End If
 
                         .OriginalTxRefDebtorName = "NOTPROVIDED"
-                        .OriginalTxRefDebtorId = TRIBAN_200(0).CustomerCode.ToString.PadLeft(15, "0")
+                        .OriginalTxRefDebtorId = tribanEnt.CustomerCode.ToString.PadLeft(15, "0")
 
                         ' A CumulativeChargeIndicator of 1 selects the debit branch. In both
                         ' branches, reason indicators other than 1 to 4 leave
@@ -382,12 +388,6 @@ Partial Public Class TRIBANFile
                         .OriginalTxRefDebtorAgentBIC = "CRBAGRAAXXX"
 
                         .CancellationReasonInfoReasonCode = "DUPL"
-
-                        If triban_400Ent.BICReceptionBank.Trim = String.Empty Then
-                            .OriginalTxRefCreditorAgentBIC = GetBICCode(triban_400Ent.ReceptionBank)
-                        Else
-                            .OriginalTxRefCreditorAgentBIC = triban_400Ent.BICReceptionBank.Trim
-                        End If
 
                         .OriginalTxRefCreditorAccount = triban_400Ent.CreditAccount.Trim
                     End With
