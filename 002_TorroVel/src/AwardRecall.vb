@@ -264,7 +264,7 @@ Public Class AwardRecall_01
         ' 
         ' Validate record length
         '
-        If strRecord.Length > 89 Then
+        If strRecord.Length > 100 Then
             '
             ' Set error and exit
             '

@@ -155,13 +155,13 @@ Public Class AwardRecallFile
     ''' <remarks></remarks>
     Private Function GetAwardRecall() As Byte()
         ' The order is header, details, trailer. The header and trailer Serialize add their
-        ' own line break; the detail Serialize does not.
+        ' own line break; the detail Serialize does not, so it is added here.
         Dim myRows As New List(Of String)
 
 
         myRows.Add(AwardRecall_00.Serialize)
         For Each ar01 In AwardRecall_01
-            myRows.Add(ar01.Serialize)
+            myRows.Add(ar01.Serialize & vbCrLf)
         Next
         myRows.Add(AwardRecall_02.Serialize)
 
@@ -215,7 +215,7 @@ Public Class AwardRecallFile
         ' The trailer count is copied from the parsed trailer, not recounted from the detail
         ' list.
         fileIBAN.AwardRecallIBAN_02.TotalRecords = AwardRecall_02.TotalRecords
-        fileIBAN.AwardRecallIBAN_02.Filler = Space(94)
+        fileIBAN.AwardRecallIBAN_02.Filler = Space(194)
 
         Return fileIBAN.SaveFile()
     End Function
