@@ -10,14 +10,6 @@ Public MustInherit Class PendingFile : Inherits File
     End Function
 End Class
 
-Public Class ExcelDebitFile : Inherits PendingFile
-    Protected Overrides ReadOnly Property IssueTitle As String = "Excel sheets: the Aspose.Cells stand-in does real work, and the Excel credit, debit and DIAS files"
-End Class
-Public Class ExcelDebitIBANFile : Inherits ExcelDebitFile
-End Class
-Public Class ExcelDIASIBANFile : Inherits ExcelDebitFile
-End Class
-
 Public Class Pain002File : Inherits PendingFile
     Protected Overrides ReadOnly Property IssueTitle As String = "TorroVel: Pain002File and the four Emporiki classes, in their plainest working form"
 End Class
