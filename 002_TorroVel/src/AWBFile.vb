@@ -2,7 +2,7 @@
 ''' The web-banking transfer file with 15-digit accounts: a header line (AWB_00) and one tab
 ''' separated line per transfer (AWB_01). The IBAN targets and pain.001 go through AWBIBANFile.
 ''' </summary>
-Public Class AWBFile : Inherits File
+Public Class AWBFile : Inherits AWBTextFile
 
     'Implementation of Records
     Private mAWB_00 As New AWB_00
@@ -26,45 +26,7 @@ Public Class AWBFile : Inherits File
 
     'File Processing
     Public Overrides Sub ProcessFile()
-        Try
-            ' Counts every row, blank ones included, so it follows the physical line number.
-            mCurrentRow = 1
-            mFileRows = Utils.File.LoadTextFile(FileStream, ByPass737)
-            Dim headerRead As Boolean = False
-
-            For Each r As String In mFileRows
-                If r.Trim() <> String.Empty Then
-                    If Not headerRead Then
-                        headerRead = True
-                        Me.AWB_00.Deserialize(r)
-                        If Not Me.AWB_00.Validate(r) Then
-                            If Me.HandleRecordError(Me.AWB_00) > 0 Then Exit For
-                        End If
-                        ' The header's type must be the type the file is converted as.
-                        If GetAWBFileType() <> String.Empty AndAlso Me.AWB_00.FileType <> GetAWBFileType() Then
-                            HandleGenericError(ErrorSeverity.Critical, 999, "AWBFile: File type '" & Me.AWB_00.FileType & "' is not '" & GetAWBFileType() & "'.",
-                                               "Το αρχείο δεν είναι του τύπου που επιλέξατε.")
-                            Exit For
-                        End If
-                    Else
-                        Dim objRecord As New AWB_01
-                        objRecord.Deserialize(r)
-                        If objRecord.Validate(r) Then
-                            Me.AWB_01.Add(objRecord)
-                        Else
-                            If Me.HandleRecordError(objRecord) > 0 Then Exit For
-                        End If
-                    End If
-                End If
-
-                mCurrentRow += 1
-            Next
-        Catch ex As System.Exception
-            mErrorCode = 999
-            mErrorMessage = ex.Message
-            mErrorMessageFriendly = "Παρουσιάστηκε σφάλμα κατά την επεξεργασία του αρχείου. Παρακαλούμε ελέγξτε πάλι το αρχείο και δοκιμάστε ξανά."
-            mErrorSeverity = ErrorSeverity.Critical
-        End Try
+        ReadAWB(Me.AWB_00, Function() New AWB_01, Sub(r) Me.AWB_01.Add(r))
     End Sub
 
     'Generate the byte array of the converted file

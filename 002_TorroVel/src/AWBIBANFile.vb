@@ -2,7 +2,7 @@
 ''' The web-banking transfer file with IBAN accounts, the file TorteRio writes: a header line
 ''' (AWBIBAN_00) and one tab separated line per transfer (AWBIBAN_01).
 ''' </summary>
-Public Class AWBIBANFile : Inherits File
+Public Class AWBIBANFile : Inherits AWBTextFile
 
     'Implementation of Records
     Private mAWBIBAN_00 As New AWBIBAN_00
@@ -26,45 +26,7 @@ Public Class AWBIBANFile : Inherits File
 
     'File Processing
     Public Overrides Sub ProcessFile()
-        Try
-            ' Counts every row, blank ones included, so it follows the physical line number.
-            mCurrentRow = 1
-            mFileRows = Utils.File.LoadTextFile(FileStream, ByPass737)
-            Dim headerRead As Boolean = False
-
-            For Each r As String In mFileRows
-                If r.Trim() <> String.Empty Then
-                    If Not headerRead Then
-                        headerRead = True
-                        Me.AWBIBAN_00.Deserialize(r)
-                        If Not Me.AWBIBAN_00.Validate(r) Then
-                            If Me.HandleRecordError(Me.AWBIBAN_00) > 0 Then Exit For
-                        End If
-                        ' The header's type must be the type the file is converted as.
-                        If GetAWBFileType() <> String.Empty AndAlso Me.AWBIBAN_00.FileType <> GetAWBFileType() Then
-                            HandleGenericError(ErrorSeverity.Critical, 999, "AWBIBANFile: File type '" & Me.AWBIBAN_00.FileType & "' is not '" & GetAWBFileType() & "'.",
-                                               "Το αρχείο δεν είναι του τύπου που επιλέξατε.")
-                            Exit For
-                        End If
-                    Else
-                        Dim objRecord As New AWBIBAN_01
-                        objRecord.Deserialize(r)
-                        If objRecord.Validate(r) Then
-                            Me.AWBIBAN_01.Add(objRecord)
-                        Else
-                            If Me.HandleRecordError(objRecord) > 0 Then Exit For
-                        End If
-                    End If
-                End If
-
-                mCurrentRow += 1
-            Next
-        Catch ex As System.Exception
-            mErrorCode = 999
-            mErrorMessage = ex.Message
-            mErrorMessageFriendly = "Παρουσιάστηκε σφάλμα κατά την επεξεργασία του αρχείου. Παρακαλούμε ελέγξτε πάλι το αρχείο και δοκιμάστε ξανά."
-            mErrorSeverity = ErrorSeverity.Critical
-        End Try
+        ReadAWB(Me.AWBIBAN_00, Function() New AWBIBAN_01, Sub(r) Me.AWBIBAN_01.Add(CType(r, AWBIBAN_01)))
     End Sub
 
     'Generate the byte array of the converted file
