@@ -44,7 +44,8 @@ Module ReadOtherFiles
         Temp = ""
         FileSaved = True
         ReDim myInputBuffer(1000)
-        counter = 0
+        ' The header and batch lines take -1 and 0, so records are numbered from 1 as readfile numbers them.
+        counter = -1
 
         Initialize()
 
@@ -375,7 +376,7 @@ NextRecord:
 
 
         'Figuring out the  total number of records
-        counter = counter - 2
+        counter = counter - 1
 
         'Figuring out the final theoretical amount minus the teperary  total records we got to constitute our final records of information for our program
         finalRecords = counter - maxRecords

@@ -139,4 +139,20 @@ Public Class JobTests
                            Assert.True(mainForm.AccountsFile.Visible)
                        End Sub)
     End Sub
+    <Fact>
+    Public Sub DisketteBadRecordIsNamedByItsNumber()
+        Dim source As String = IO.Path.Combine(FileTests.Folder, "diskette_bad.txt")
+        IO.File.WriteAllLines(source, {"00010000001260010001NORTHWIND SA         0EUR1990000000001                  2026",
+                                       "100101100002101000001161226000020000000022550                           20261216",
+                                       "20010000110000200000000300000150001 JANUARY SALARY                              ",
+                                       "20010000210000200000000400000ABC00                                             "})
+        ProgramRun.Messages.Clear()
+        ProgramRun.Run(Sub()
+                           FileSaved = True
+                           ProgramRun.NextFile = source
+                           mainForm.mnuOpenFileFTPItemSalary.PerformClick()
+                           Assert.Equal(1, mainForm.AccountsFile.Items.Count)
+                       End Sub)
+        Assert.Contains(ProgramRun.Messages, Function(m) m.Contains("Στο αρχείο δεν μπόρεσε να φορτωθεί η παρακάτω γραμμή") AndAlso m.EndsWith(vbCr & "2"))
+    End Sub
 End Class
