@@ -1,5 +1,3 @@
-Imports System.Xml.Linq
-
 ''' <summary>
 ''' A pain.002.001.03 status reply to a pain.001 this library wrote. SaveFile gives the DIAS IBAN
 ''' sheet with one row per transaction, whose columns J (payment status) and K (rejection / return
