@@ -306,8 +306,9 @@ Namespace Global.Aspose.Cells
         ''' <summary>One NPOI style per distinct look, so a sheet never runs out of styles.</summary>
         Friend Function ToCellStyle(ByVal book As IWorkbook) As ICellStyle
             Dim known = Made.GetOrCreateValue(book)
+            Dim look As String = Describe()
             Dim result As ICellStyle = Nothing
-            If known.TryGetValue(Describe(), result) Then Return result
+            If known.TryGetValue(look, result) Then Return result
 
             result = book.CreateCellStyle()
             Dim lines As New Dictionary(Of CellBorderType, NPOI.SS.UserModel.BorderStyle) From {
@@ -342,7 +343,7 @@ Namespace Global.Aspose.Cells
             End Select
             result.WrapText = IsTextWrapped
 
-            known(Describe()) = result
+            known(look) = result
             Return result
         End Function
     End Class

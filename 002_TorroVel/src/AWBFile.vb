@@ -36,22 +36,12 @@ Public Class AWBFile : Inherits AWBTextFile
 
         Select Case TargetFileType
             Case FileType.AWBPayroll, FileType.AWBSuppliers, FileType.AWBOther
-                byOutput = GetAWB()
+                byOutput = WriteAWB(Me.AWB_00, Me.AWB_01)
             Case FileType.AWBPayrollIBAN, FileType.AWBSuppliersIBAN, FileType.AWBOtherIBAN, FileType.Pain001
                 byOutput = GetAWBIBAN()
         End Select
 
         Return byOutput
-    End Function
-
-    Private Function GetAWB() As Byte()
-        Dim fileRows As New List(Of String)
-        fileRows.Add(Me.AWB_00.Serialize)
-        For Each objRecord In Me.AWB_01
-            fileRows.Add(objRecord.Serialize)
-        Next
-
-        Return Utils.File.SaveTextFile(fileRows, False)
     End Function
 
     ''' <summary>

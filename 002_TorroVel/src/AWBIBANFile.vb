@@ -38,22 +38,12 @@ Public Class AWBIBANFile : Inherits AWBTextFile
             Case FileType.AWBPayroll, FileType.AWBSuppliers, FileType.AWBOther
                 byOutput = GetAWB()
             Case FileType.AWBPayrollIBAN, FileType.AWBSuppliersIBAN, FileType.AWBOtherIBAN
-                byOutput = GetAWBIBAN()
+                byOutput = WriteAWB(Me.AWBIBAN_00, Me.AWBIBAN_01)
             Case FileType.Pain001
                 byOutput = GetPain001()
         End Select
 
         Return byOutput
-    End Function
-
-    Private Function GetAWBIBAN() As Byte()
-        Dim fileRows As New List(Of String)
-        fileRows.Add(Me.AWBIBAN_00.Serialize)
-        For Each objRecord In Me.AWBIBAN_01
-            fileRows.Add(objRecord.Serialize)
-        Next
-
-        Return Utils.File.SaveTextFile(fileRows, False)
     End Function
 
     ''' <summary>

@@ -1,6 +1,7 @@
 ''' <summary>
-''' What AWBFile and AWBIBANFile share: reading the transfer file, a header line and then one
-''' detail line per transfer, each checked with Validate and reported through HandleRecordError.
+''' What AWBFile and AWBIBANFile share: reading and writing the transfer file, a header line and
+''' then one detail line per transfer, each checked with Validate and reported through
+''' HandleRecordError.
 ''' </summary>
 Public MustInherit Class AWBTextFile : Inherits File
 
@@ -45,4 +46,11 @@ Public MustInherit Class AWBTextFile : Inherits File
             mErrorSeverity = ErrorSeverity.Critical
         End Try
     End Sub
+
+    ''' <summary>The file's lines: the header, then one line per transfer.</summary>
+    Protected Shared Function WriteAWB(ByVal header As AWB_00, ByVal details As IEnumerable(Of AWB_01)) As Byte()
+        Dim fileRows As New List(Of String) From {header.Serialize}
+        fileRows.AddRange(details.Select(Function(r) r.Serialize))
+        Return Utils.File.SaveTextFile(fileRows, False)
+    End Function
 End Class

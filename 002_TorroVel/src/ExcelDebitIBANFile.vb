@@ -58,7 +58,7 @@ Public Class ExcelDebitIBANFile
     End Sub
 
     ''' <summary>The header cells D1 to E8, read as ExcelCreditIBANFile reads them.</summary>
-    Friend Shared Sub ReadHeader(ByVal lWorksheet As Worksheet, ByVal header As ExcelCreditIBAN_00)
+    Private Shared Sub ReadHeader(ByVal lWorksheet As Worksheet, ByVal header As ExcelCreditIBAN_00)
         header.CustomerCode = lWorksheet.Cells("D1").StringValue
         header.CustomerName = lWorksheet.Cells("D2").StringValue
         header.ReportName = lWorksheet.Cells("D3").StringValue
