@@ -1423,13 +1423,15 @@ LABELERROR:
     ' Η πρώτη γραμμή του αρχείου: ο τρέχων χρεούμενος, ο τύπος και το πλήθος των εγγραφών, όπως τη διαβάζει η readfile.
     Function SaveHeader() As String
         Dim count As String = Format(Val(mainForm.Total.Text), "0000")
+        ' The date as readfile reads it back, whatever the system's short date.
+        Dim transferDate As String = Format(mainForm.TransferDate.Value, "dd/MM/yyyy")
         Select Case sTransferType
             Case "04"
-                Return mainForm.CreditAccount.Text & Chr(9) & mainForm.TransferDate.Text & Chr(9) & count
+                Return mainForm.CreditAccount.Text & Chr(9) & transferDate & Chr(9) & count
             Case "20", "22"
-                Return mainForm.CreditAccount.Text & Chr(9) & mainForm.TransferDate.Text & Chr(9) & sTransferType & Chr(9) & count
+                Return mainForm.CreditAccount.Text & Chr(9) & transferDate & Chr(9) & sTransferType & Chr(9) & count
             Case "21"
-                Return mainForm.CreditAccount.Text & Chr(9) & mainForm.TransferDate.Text & Chr(9) & resolve("month", LTrim(RTrim(mainForm.cmbperiod.Text))) & LTrim(RTrim(mainForm.cmbyear.Text)) & Chr(9) & sTransferType & Chr(9) & count
+                Return mainForm.CreditAccount.Text & Chr(9) & transferDate & Chr(9) & resolve("month", LTrim(RTrim(mainForm.cmbperiod.Text))) & LTrim(RTrim(mainForm.cmbyear.Text)) & Chr(9) & sTransferType & Chr(9) & count
             Case Else
                 Return mainForm.CreditAccount.Text & Chr(9) & sTransferType & Chr(9) & count
         End Select

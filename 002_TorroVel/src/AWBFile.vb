@@ -60,6 +60,7 @@ Public Class AWBFile : Inherits AWBTextFile
         objFileOutput.AWBIBAN_00.DebitAccount = IbanUtils.GetIbanAccount(IbanUtils.CountryMode.GR, IbanUtils.BankMode.GalroTor, Me.AWB_00.DebitAccount)
         objFileOutput.AWBIBAN_00.FileType = Me.AWB_00.FileType
         objFileOutput.AWBIBAN_00.TotalRecords = Me.AWB_00.TotalRecords
+        objFileOutput.AWBIBAN_00.TransferDate = Me.AWB_00.TransferDate
 
         For Each objRecord In Me.AWB_01
             Dim objRecordOutput As New AWBIBAN_01
@@ -67,6 +68,7 @@ Public Class AWBFile : Inherits AWBTextFile
             objRecordOutput.Amount = objRecord.Amount
             objRecordOutput.ReasonDepositor = objRecord.ReasonDepositor
             objRecordOutput.ReasonBeneficiary = objRecord.ReasonBeneficiary
+            objRecordOutput.RemittanceInfo = objRecord.RemittanceInfo
             objFileOutput.AWBIBAN_01.Add(objRecordOutput)
         Next
 

@@ -82,7 +82,7 @@ Public Class AWBIBANFile : Inherits AWBTextFile
         sbuilder.Append("<CstmrCdtTrfInitn>")
         sbuilder.Append(Me.AWBIBAN_00.ToPain001Header(Me.AWBIBAN_00.DebitAccount, Me.AWBIBAN_01.Count, Math.Round(Me.AWBIBAN_01.Sum(Function(r) r.Amount), 2)))
         For Each objRecord In Me.AWBIBAN_01
-            sbuilder.Append(objRecord.ToPain001PaymentInformation(GetAWBToPainFileType(), Me.AWBIBAN_00.DebitAccount, objRecord.CreditAccount, objRecord.RemittanceInfo))
+            sbuilder.Append(objRecord.ToPain001PaymentInformation(GetAWBToPainFileType(), Me.AWBIBAN_00.DebitAccount, objRecord.CreditAccount, objRecord.RemittanceInfo, Me.AWBIBAN_00.RequestedExecutionDate()))
         Next
         sbuilder.Append("</CstmrCdtTrfInitn>")
         sbuilder.Append("</Document>")

@@ -4,8 +4,6 @@
 ''' </summary>
 Public Class AWBIBAN_01 : Inherits AWB_01
 
-    Public Property RemittanceInfo As String = String.Empty
-
     Protected Overrides Function IsAccount(ByVal account As String) As Boolean
         Return account.Length = 27 AndAlso IbanUtils.CheckIbanAccount(IbanUtils.CountryMode.GR, IbanUtils.BankMode.GalroTor, account)
     End Function
@@ -16,17 +14,6 @@ Public Class AWBIBAN_01 : Inherits AWB_01
             Return IbanUtils.GetIbanAccount(IbanUtils.CountryMode.GR, IbanUtils.BankMode.GalroTor, account)
         End If
         Return account
-    End Function
-
-    Public Overrides Function Validate(ByVal strRecord As String) As Boolean
-        If Not MyBase.Validate(strRecord) Then Return False
-        If RemittanceInfo.Length > 140 Then
-            MyBase.mErrorSeverity = ErrorSeverity.RecordError
-            MyBase.mErrorCode = "AWBIBAN_01"
-            MyBase.mErrorDescription = "Το μήνυμα προς τον δικαιούχο ξεπερνά τους 140 χαρακτήρες."
-            Return False
-        End If
-        Return True
     End Function
 
     Public Overrides Function Serialize() As String

@@ -29,6 +29,11 @@ Public MustInherit Class AWBTextFile : Inherits File
                     Else
                         Dim objRecord As AWB_01 = newDetail()
                         objRecord.Deserialize(r)
+                        If header.TransferDate <> String.Empty Then
+                            ' A dated file's fourth field is the message to the beneficiary.
+                            objRecord.RemittanceInfo = objRecord.ReasonBeneficiary
+                            objRecord.ReasonBeneficiary = String.Empty
+                        End If
                         If objRecord.Validate(r) Then
                             addDetail(objRecord)
                         Else

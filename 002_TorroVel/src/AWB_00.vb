@@ -1,12 +1,14 @@
 ''' <summary>
 ''' Header line of the web-banking transfer file: payer account (15 digits), file type ("02"
-''' payroll, "03" suppliers, "00" other) and record count, separated by tabs.
+''' payroll, "03" suppliers, "00" other) and record count, separated by tabs. A dated other-transfers
+''' file holds its transfer date (dd/MM/yyyy) in place of the type.
 ''' </summary>
 Public Class AWB_00 : Inherits Record
 
     Public Property DebitAccount As String = String.Empty
     Public Property FileType As String = String.Empty
     Public Property TotalRecords As Integer
+    Public Property TransferDate As String = String.Empty
 
     Protected Overridable Function IsAccount(ByVal account As String) As Boolean
         Return account.Length = 15 AndAlso Utils.Validation.ValidateLocalAccount(account)
@@ -32,7 +34,17 @@ Public Class AWB_00 : Inherits Record
         DebitAccount = parts(0).Trim()
         FileType = parts(1).Trim()
         TotalRecords = CInt(Val(parts(2).Trim()))
+        If Date.TryParseExact(FileType, "d/M/yyyy", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Nothing) Then
+            TransferDate = FileType
+            FileType = "00"
+        End If
     End Sub
+
+    ''' <summary>The transfer date as yyyy-MM-dd, or Nothing when the file is not dated.</summary>
+    Public Function RequestedExecutionDate() As String
+        If TransferDate = String.Empty Then Return Nothing
+        Return Date.ParseExact(TransferDate, "d/M/yyyy", Globalization.CultureInfo.InvariantCulture).ToString("yyyy-MM-dd")
+    End Function
 
     ''' <summary>The pain.001 group header; debitIban is the payer as an IBAN.</summary>
     Public Function ToPain001Header(ByVal debitIban As String, ByVal totalTxons As Integer, ByVal totalAmount As Double) As String

@@ -1,7 +1,8 @@
 ''' <summary>
 ''' Detail line of the web-banking transfer file: beneficiary account (15 digits), amount with a
 ''' decimal comma, reason of the payer and reason of the beneficiary (20 characters each),
-''' separated by tabs.
+''' separated by tabs. In a dated file the fourth field is the message to the beneficiary
+''' (RemittanceInfo, 140 characters).
 ''' </summary>
 Public Class AWB_01 : Inherits Record
 
@@ -9,6 +10,7 @@ Public Class AWB_01 : Inherits Record
     Public Property Amount As Double
     Public Property ReasonDepositor As String = String.Empty
     Public Property ReasonBeneficiary As String = String.Empty
+    Public Property RemittanceInfo As String = String.Empty
 
     Protected Overridable Function IsAccount(ByVal account As String) As Boolean
         Return account.Length = 15 AndAlso Utils.Validation.ValidateLocalAccount(account)
@@ -31,7 +33,7 @@ Public Class AWB_01 : Inherits Record
 
     ''' <summary>
     ''' The amount must have a decimal comma, at most 2 decimals and at most 11 characters; the
-    ''' reasons at most 20 characters.
+    ''' reasons at most 20 characters, the message at most 140.
     ''' </summary>
     Public Overrides Function Validate(ByVal strRecord As String) As Boolean
         Dim parts() As String = strRecord.Split(CChar(vbTab))
@@ -39,6 +41,7 @@ Public Class AWB_01 : Inherits Record
         If Not IsAccount(CreditAccount) Then Return Fail("Ο λογαριασμός πίστωσης δεν είναι σωστός.")
         If Not Text.RegularExpressions.Regex.IsMatch(parts(1).Trim(), "^[0-9]{1,8}(,[0-9]{1,2})?$") Then Return Fail("Το ποσό δεν είναι σωστό.")
         If ReasonDepositor.Length > 20 OrElse ReasonBeneficiary.Length > 20 Then Return Fail("Η αιτιολογία ξεπερνά τους 20 χαρακτήρες.")
+        If RemittanceInfo.Length > 140 Then Return Fail("Το μήνυμα προς τον δικαιούχο ξεπερνά τους 140 χαρακτήρες.")
         Return True
     End Function
 
@@ -58,9 +61,12 @@ Public Class AWB_01 : Inherits Record
         ReasonBeneficiary = parts(3).Trim()
     End Sub
 
-    ''' <summary>One pain.001 payment group for this line; both accounts must be IBANs.</summary>
-    Public Function ToPain001PaymentInformation(ByVal purposeCode As String, ByVal debitIban As String, ByVal creditIban As String, ByVal remittanceInfo As String) As String
+    ''' <summary>
+    ''' One pain.001 payment group for this line; both accounts must be IBANs. executionDate
+    ''' (yyyy-MM-dd) is the dated file's date, Nothing for today.
+    ''' </summary>
+    Public Function ToPain001PaymentInformation(ByVal purposeCode As String, ByVal debitIban As String, ByVal creditIban As String, ByVal remittanceInfo As String, ByVal executionDate As String) As String
         Return CreatePain001PaymentInformation(purposeCode, debitIban, creditIban, If(ReasonDepositor, "").XMLSanitize(),
-                                               If(ReasonBeneficiary, "").XMLSanitize(), If(remittanceInfo, "").XMLSanitize(), Amount)
+                                               If(ReasonBeneficiary, "").XMLSanitize(), If(remittanceInfo, "").XMLSanitize(), Amount, executionDate)
     End Function
 End Class

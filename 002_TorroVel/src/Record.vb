@@ -83,7 +83,8 @@ Public MustInherit Class Record
                                                        reasonDepositor As String,
                                                        reasonBeneficiary As String,
                                                        remittanceInfo As String,
-                                                       amount As Double) As String
+                                                       amount As Double,
+                                                       Optional requestedExecutionDate As String = Nothing) As String
 
         Dim strPainPaymentInformation As String = String.Empty
         ' Substring(4, 3) reads the 5th to 7th characters of creditAccount, and it throws if
@@ -114,8 +115,8 @@ Public MustInherit Class Record
         strPainPaymentInformation += "<Cd>SEPA</Cd>"
         strPainPaymentInformation += "</SvcLvl>"
         strPainPaymentInformation += "</PmtTpInf>"
-        ' The execution date is always the local date at build time.
-        strPainPaymentInformation += "<ReqdExctnDt>" & DateTime.Now.ToString("yyyy-MM-dd") & "</ReqdExctnDt>"
+        ' The execution date is the one given, else the local date at build time.
+        strPainPaymentInformation += "<ReqdExctnDt>" & If(requestedExecutionDate, DateTime.Now.ToString("yyyy-MM-dd")) & "</ReqdExctnDt>"
         strPainPaymentInformation += "<Dbtr>"
         strPainPaymentInformation += "<Nm>NOTPROVIDED</Nm>"
         strPainPaymentInformation += "<Id>"

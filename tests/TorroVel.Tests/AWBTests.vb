@@ -38,6 +38,26 @@ Public Class AWBTests
         Assert.Equal(Iban.Replace("Α & Β", ""), twin)
     End Sub
 
+    Private Const Dated As String = "GR4201401000100001001000001" & vbTab & "16/12/2026" & vbTab & "0002" & vbCrLf &
+        "100002000000003" & vbTab & "10,00" & vbTab & "REASON04" & vbTab & "Remittance text here" & vbCrLf &
+        "GR6301401000100002000000004" & vbTab & "20,00" & vbTab & "REASON2" & vbTab & "Second message" & vbCrLf
+
+    <Fact>
+    Public Sub DatedFileGivesItsDateAndMessagesToPain001()
+        ' The IBAN payer goes through AWBIBANFile, the 15-digit one through AWBFile.
+        For Each pain In {Convert(Dated, FileType.AWBOtherIBAN, FileType.Pain001),
+                          Convert(Dated.Replace("GR4201401000100001001000001", "100001001000001"), FileType.AWBOther, FileType.Pain001)}
+            Assert.Equal(2, Text.RegularExpressions.Regex.Matches(pain, "<ReqdExctnDt>2026-12-16</ReqdExctnDt>").Count)
+            Assert.Contains("<IBAN>GR9001401000100002000000003</IBAN>", pain)
+            Assert.Contains("<Issr>REASON04</Issr>", pain)
+            Assert.Contains("<Ustrd>" & Space(20) & "Remittance text here ", pain)
+            Assert.Contains("<Ustrd>" & Space(20) & "Second message ", pain)
+        Next
+        Dim gFile As GenericFile = Nothing
+        Assert.Null(Convert(Dated, FileType.AWBPayrollIBAN, FileType.Pain001, gFile))
+        Assert.Equal("Το αρχείο δεν είναι του τύπου που επιλέξατε.", gFile.ErrorMessageFriendly)
+    End Sub
+
     <Theory>
     <InlineData("1,234", "Το ποσό δεν είναι σωστό.")>
     <InlineData("1.50", "Το ποσό δεν είναι σωστό.")>

@@ -119,21 +119,34 @@ Public Class FileTests
     End Sub
 
     <Fact>
-    Public Sub DatedFileOpensWithItsDateAndRemittance()
+    Public Sub DatedFileOpensWithItsDateAndSavesItsPain001()
         Dim txt As String = IO.Path.Combine(Folder, "dated.txt")
-        Dim day As String = Format(Now.AddDays(2), "dd/MM/yyyy")
-        IO.File.WriteAllText(txt, "100002101000001" & vbTab & day & vbTab & "0002" & vbCrLf &
+        Dim saved As String = IO.Path.Combine(Folder, "dated-saved.txt")
+        IO.File.Delete(saved) : IO.File.Delete(IO.Path.ChangeExtension(saved, ".xml"))
+        Dim day As New Date(Now.Year + 1, 1, 5)
+        IO.File.WriteAllText(txt, "100002101000001" & vbTab & Format(day, "dd/MM/yyyy") & vbTab & "0002" & vbCrLf &
                              "100002000000003" & vbTab & "10,00" & vbTab & "REASON04" & vbTab & "Remittance text here" & vbCrLf &
-                             "GR6301401000100002000000004" & vbTab & "20,00" & vbTab & "REASON2" & vbCrLf)
-        ProgramRun.Run(Sub()
-                           ProgramRun.NextFile = txt
-                           mainForm.mnuOpenFileItemSelectedDate.PerformClick()
-                           Assert.Equal(2, mainForm.AccountsFile.Items.Count)
-                           Assert.Equal(Now.AddDays(2).Date, mainForm.TransferDate.Value.Date)
-                           mainForm.AccountsFile.SelectedIndex = 0
-                           Assert.Equal("GR9001401000100002000000003", mainForm.DebitAccount.Text)
-                           Assert.Equal("REASON04", mainForm.ReasonFrom.Text)
-                           Assert.Equal("Remittance text here", mainForm.REMITTANCEtxt.Text)
-                       End Sub)
+                             "GR6301401000100002000000004" & vbTab & "20,00" & vbTab & "REASON2" & vbTab & "Second message" & vbCrLf)
+        For Each name In {txt, saved}
+            ProgramRun.Run(Sub()
+                               ProgramRun.NextFile = name
+                               mainForm.mnuOpenFileItemSelectedDate.PerformClick()
+                               Assert.Equal(2, mainForm.AccountsFile.Items.Count)
+                               Assert.Equal(day, mainForm.TransferDate.Value.Date)
+                               mainForm.AccountsFile.SelectedIndex = 0
+                               Assert.Equal("GR9001401000100002000000003", mainForm.DebitAccount.Text)
+                               Assert.Equal("REASON04", mainForm.ReasonFrom.Text)
+                               Assert.Equal("Remittance text here", mainForm.REMITTANCEtxt.Text)
+                               If name = saved Then Return
+                               ProgramRun.NextFile = saved
+                               mainForm.mnuSaveFileItemLike.PerformClick()
+                               Assert.True(FileSaved)
+                           End Sub)
+        Next
+        Dim pain As String = IO.File.ReadAllText(IO.Path.ChangeExtension(saved, ".xml"))
+        Assert.Equal(2, Text.RegularExpressions.Regex.Matches(pain, "<ReqdExctnDt>" & Format(day, "yyyy-MM-dd") & "</ReqdExctnDt>").Count)
+        Assert.Contains("<InstdAmt Ccy=""EUR"">20</InstdAmt>", pain)
+        Assert.Contains("Second message", pain)
+        Assert.Contains("Remittance text here", pain)
     End Sub
 End Class
