@@ -388,7 +388,8 @@ ErrHandler:
         HideSave()
         ShowFile_Load(Me, New System.EventArgs())
     End Sub
-    Public Sub OpenFileProc()
+    ' False when the dialog is cancelled: then nothing is loaded.
+    Public Function OpenFileProc() As Boolean
 
         On Error GoTo ErrHandler
         With CommonDialog1Open
@@ -407,7 +408,7 @@ ErrHandler:
             .CheckPathExists = True
             .CheckPathExists = True
             ' Cancel loads nothing.
-            If .ShowDialog() <> DialogResult.OK Then Exit Sub
+            If .ShowDialog() <> DialogResult.OK Then Return False
         End With
 
 
@@ -425,18 +426,18 @@ ErrHandler:
             MsgBox("Πρέπει να επιλέξετε αρχείο ", MsgBoxStyle.Critical, "Αποτυχημένη ενέργεια")
         End If
 
-        Exit Sub
+        Return True
 ErrHandler:
 
         ' Error 2 is treated as a user cancel and ends silently.
         If Err.Number = 2 Then
 
-            Exit Sub ' User error.
+            Exit Function ' User error.
         Else
 
             MsgBox(Err.Number & ":" & Err.Description, MsgBoxStyle.Critical Or MsgBoxStyle.ApplicationModal, "Γενικό Σφάλμα!")
         End If
-    End Sub
+    End Function
 
     ''' <summary>
     ''' True while the rows come from a file of another format (diskette, Alphaline, pain.001), so
@@ -449,11 +450,18 @@ ErrHandler:
         If CheckSavedWhenNavigate() = False Then
             Exit Sub
         End If
+        Dim previous() As String = {ReadOtherFiles.FTPsTransferType, ReadOtherFiles.ALINEsTransferType, sTransferType}
         ReadOtherFiles.FTPsTransferType = ftpType
         ReadOtherFiles.ALINEsTransferType = alineType
         sTransferType = transferType
-        OpenFileProc()
-        ConvertedSource = ftpType <> "" Or alineType <> "" Or InStr(CommonDialog1Open.FileName.ToUpper, ".XML") > 0
+        If OpenFileProc() Then
+            ConvertedSource = ftpType <> "" Or alineType <> "" Or InStr(CommonDialog1Open.FileName.ToUpper, ".XML") > 0
+        Else
+            ' A cancelled dialog leaves the file's type and Save as they were.
+            ReadOtherFiles.FTPsTransferType = previous(0)
+            ReadOtherFiles.ALINEsTransferType = previous(1)
+            sTransferType = previous(2)
+        End If
     End Sub
     Public Sub mnuOpenFileItemSalary_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles mnuOpenFileItemSalary.Click
         OpenFileAs("02", "", "")

@@ -41,15 +41,17 @@ Public Class JobTests
                        End Sub)
     End Sub
 
-    Private Shared Sub ConvertAndSave(ByVal source As String, ByVal lines() As String, ByVal menu As ToolStripMenuItem)
+    Private Shared Sub ConvertAndSave(ByVal source As String, ByVal lines() As String, ByVal menu As Func(Of ToolStripMenuItem))
         IO.File.WriteAllLines(source, lines)
         Dim saved As String = IO.Path.ChangeExtension(source, ".saved.txt")
         IO.File.Delete(saved)
         ProgramRun.Run(Sub()
                            FileSaved = True
                            ProgramRun.NextFile = source
-                           menu.PerformClick()
+                           menu().PerformClick()
                            Assert.Equal(2, mainForm.AccountsFile.Items.Count)
+                           ' A cancelled open of another type changes neither the type nor Save.
+                           mainForm.mnuOpenFileItemSuppliers.PerformClick()
                            ProgramRun.NextFile = saved
                            mainForm.mnuSaveFileItem.PerformClick()
                        End Sub)
@@ -65,7 +67,7 @@ Public Class JobTests
         ConvertAndSave(IO.Path.Combine(FileTests.Folder, "alphaline.txt"),
                        {"1100002101000001100002000000003000000015000000000000SALARY JAN          ",
                         "1100002101000001100002000000004000000007550000000000SALARY JAN          "},
-                       mainForm.mnuOpenFileALPHALINEItemSalary)
+                       Function() mainForm.mnuOpenFileALPHALINEItemSalary)
     End Sub
 
     <Fact>
@@ -75,7 +77,7 @@ Public Class JobTests
                         "100101100002101000001161226000020000000022550                           20261216",
                         "20010000110000200000000300000150001 JANUARY SALARY                              ",
                         "20010000210000200000000400000075500                                             "},
-                       mainForm.mnuOpenFileFTPItemSalary)
+                       Function() mainForm.mnuOpenFileFTPItemSalary)
     End Sub
 
     <Fact>
