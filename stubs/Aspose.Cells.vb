@@ -194,11 +194,15 @@ Namespace Global.Aspose.Cells
             Return If(r.GetCell(Column), r.CreateCell(Column))
         End Function
 
-        ''' <summary>The text the cell shows, in the current culture; formulas give their value; empty gives "".</summary>
+        ''' <summary>
+        ''' The text the cell shows, in the current culture (a date in the built-in short-date format,
+        ''' 14, as the culture's short date); formulas give their value; empty gives "".
+        ''' </summary>
         Public ReadOnly Property StringValue As String
             Get
                 Dim c As ICell = Existing()
                 If c Is Nothing Then Return String.Empty
+                If c.CellType = CellType.Numeric AndAlso c.CellStyle.DataFormat = 14 Then Return CDate(c.DateCellValue).ToShortDateString()
                 Dim evaluator = mSheet.Owner.Book.GetCreationHelper().CreateFormulaEvaluator()
                 Return New DataFormatter(Globalization.CultureInfo.CurrentCulture).FormatCellValue(c, evaluator)
             End Get

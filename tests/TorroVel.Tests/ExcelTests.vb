@@ -70,6 +70,15 @@ Public Class ExcelTests
             Assert.Contains("<ReqdExctnDt>2024-03-05</ReqdExctnDt>", pain)
             Assert.Contains("<Ustrd>ΑΙΤΙΟΛΟΓΙΑ 1        Μήνυμα ένα", pain)
             Assert.Equal("GR1701401230123456789012345", Read(New GenericFile().Convert(New IO.MemoryStream(ConversionTests.Data(name)), FileType.ExcelCreditIBAN, FileType.ExcelCreditIBAN)).Cells("B10").StringValue)
+
+            ' A date typed into a spreadsheet program has the built-in short-date format (14).
+            Dim book As New Workbook(New IO.MemoryStream(ConversionTests.Data(name)))
+            Dim d5 As Cell = book.Worksheets(0).Cells("D5")
+            Dim style As Style = d5.GetStyle()
+            style.Custom = "m/d/yy"
+            d5.SetStyle(style)
+            d5.PutValue(New Date(2024, 4, 9))
+            Assert.Contains("<ReqdExctnDt>2024-04-09</ReqdExctnDt>", ConversionTests.Convert(book.SaveToStream().ToArray(), FileType.ExcelCreditIBAN, FileType.Pain001))
         Next
     End Sub
 
