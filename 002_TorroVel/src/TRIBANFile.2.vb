@@ -59,16 +59,9 @@ Partial Public Class TRIBANFile
             Next
         Next
 
-        For Each group In pain.PaymentInformation
-            group.NumberOfTxons = group.CreditTransferTransInfo.Count
-            group.ControlSum = Math.Round(group.CreditTransferTransInfo.Sum(Function(t) t.Amount), 2)
-        Next
-        pain.GroupHeader.NumberOfTxons = pain.PaymentInformation.Sum(Function(g) g.NumberOfTxons.Value)
-        pain.GroupHeader.SumAmount = Math.Round(pain.PaymentInformation.Sum(Function(g) g.ControlSum.Value), 2)
-
         ' The file name is replaced only now: DebtorIssuer falls back to the source file name.
         FileName = GetFileName("pain001")
-        Return pain.SaveFile()
+        Return EVRIVIKPain001.Totals(pain).SaveFile()
     End Function
 
     ''' <summary>
