@@ -48,7 +48,7 @@ Public Class AWBIBANFile : Inherits AWBTextFile
 
     ''' <summary>
     ''' Copies the records with 15-digit accounts into an AWBFile; the message to the beneficiary
-    ''' has no place there and is dropped.
+    ''' has a place there only in a dated file, and is dropped from any other.
     ''' </summary>
     Private Function GetAWB() As Byte()
         Dim objFileOutput As New AWBFile
@@ -58,6 +58,7 @@ Public Class AWBIBANFile : Inherits AWBTextFile
         objFileOutput.AWB_00.DebitAccount = IbanUtils.GetLocalAccount(IbanUtils.CountryMode.GR, IbanUtils.BankMode.GalroTor, Me.AWBIBAN_00.DebitAccount)
         objFileOutput.AWB_00.FileType = Me.AWBIBAN_00.FileType
         objFileOutput.AWB_00.TotalRecords = Me.AWBIBAN_00.TotalRecords
+        objFileOutput.AWB_00.TransferDate = Me.AWBIBAN_00.TransferDate
 
         For Each objRecord In Me.AWBIBAN_01
             Dim objRecordOutput As New AWB_01
@@ -65,6 +66,7 @@ Public Class AWBIBANFile : Inherits AWBTextFile
             objRecordOutput.Amount = objRecord.Amount
             objRecordOutput.ReasonDepositor = objRecord.ReasonDepositor
             objRecordOutput.ReasonBeneficiary = objRecord.ReasonBeneficiary
+            objRecordOutput.RemittanceInfo = objRecord.RemittanceInfo
             objFileOutput.AWB_01.Add(objRecordOutput)
         Next
 

@@ -26,7 +26,9 @@ Public Class AWB_00 : Inherits Record
     End Function
 
     Public Overrides Function Serialize() As String
-        Return DebitAccount & vbTab & FileType & vbTab & TotalRecords.ToString.PadLeft(4, "0"c) & vbCrLf
+        ' A dated file writes its date, as dd/MM/yyyy, in place of the type.
+        Dim typeOrDate As String = If(TransferDate = String.Empty, FileType, Date.ParseExact(TransferDate, "d/M/yyyy", Globalization.CultureInfo.InvariantCulture).ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture))
+        Return DebitAccount & vbTab & typeOrDate & vbTab & TotalRecords.ToString.PadLeft(4, "0"c) & vbCrLf
     End Function
 
     Public Overrides Sub Deserialize(ByVal strRecord As String)

@@ -201,6 +201,7 @@ Public Class Pain001File
         awb.AWB_00.FileType = Utils.Pain.GetPainToAWBFileType(Me.PaymentInformation(0).CreditTransferTransInfo(0).PurposeCode, Me.TargetFileType)
         ' This is copied from the group header, not counted from the transactions added below.
         awb.AWB_00.TotalRecords = Me.GroupHeader.NumberOfTxons
+        awb.AWB_00.TransferDate = GetTransferDate(awb.AWB_00.FileType)
 
         For Each paymentGroup In Me.PaymentInformation
             For Each transInfo In paymentGroup.CreditTransferTransInfo
@@ -216,6 +217,7 @@ Public Class Pain001File
                 ' ProcessFile are already at least 140 long. The first 20 characters, trimmed,
                 ' become the beneficiary reason.
                 awb01.ReasonBeneficiary = transInfo.RemittanceInfo.PadLeft(140, " "c).Substring(0, 20).Trim
+                awb01.RemittanceInfo = transInfo.RemittanceInfo.PadLeft(140, " "c).Substring(20).PadLeft(140, " "c)
 
                 awb.AWB_01.Add(awb01)
             Next
@@ -248,6 +250,7 @@ Public Class Pain001File
         awb.AWBIBAN_00.DebitAccount = Me.PaymentInformation(0).DebtorAccount
         awb.AWBIBAN_00.FileType = Utils.Pain.GetPainToAWBFileType(Me.PaymentInformation(0).CreditTransferTransInfo(0).PurposeCode, Me.TargetFileType)
         awb.AWBIBAN_00.TotalRecords = Me.GroupHeader.NumberOfTxons
+        awb.AWBIBAN_00.TransferDate = GetTransferDate(awb.AWBIBAN_00.FileType)
 
         For Each paymentGroup In Me.PaymentInformation
             For Each transInfo In paymentGroup.CreditTransferTransInfo
@@ -268,6 +271,20 @@ Public Class Pain001File
 
         FileName = FileName.Replace(".xml", ".txt")
         Return awb.SaveFile()
+    End Function
+
+    ''' <summary>
+    ''' A dated other-transfers file carries its chosen date, which can only be after today, as
+    ''' ReqdExctnDt; every other file carries the day it was saved. So an "00" file whose first
+    ''' group is due after today gets that date (dd/MM/yyyy), any other file none.
+    ''' </summary>
+    Private Function GetTransferDate(ByVal awbFileType As String) As String
+        Dim executionDate As Date
+        If awbFileType = "00" AndAlso Date.TryParseExact(Me.PaymentInformation(0).RequestedExecutionDate, "yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture,
+                                                         Globalization.DateTimeStyles.None, executionDate) AndAlso executionDate > Date.Today Then
+            Return executionDate.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture)
+        End If
+        Return String.Empty
     End Function
 
     ''' <summary>

@@ -38,21 +38,27 @@ Public Class AWBTests
         Assert.Equal(Iban.Replace("Α & Β", ""), twin)
     End Sub
 
-    Private Const Dated As String = "GR4201401000100001001000001" & vbTab & "16/12/2026" & vbTab & "0002" & vbCrLf &
-        "100002000000003" & vbTab & "10,00" & vbTab & "REASON04" & vbTab & "Remittance text here" & vbCrLf &
+    Private Shared ReadOnly Day As Date = Date.Today.AddDays(20)
+    Private Shared ReadOnly Dated As String = "GR4201401000100001001000001" & vbTab & Day.ToString("dd/MM/yyyy") & vbTab & "0002" & vbCrLf &
+        "GR9001401000100002000000003" & vbTab & "10,00" & vbTab & "REASON04" & vbTab & "Remittance text here" & vbCrLf &
         "GR6301401000100002000000004" & vbTab & "20,00" & vbTab & "REASON2" & vbTab & "Second message" & vbCrLf
 
     <Fact>
-    Public Sub DatedFileGivesItsDateAndMessagesToPain001()
+    Public Sub DatedFileGivesItsDateAndMessagesToPain001AndBack()
         ' The IBAN payer goes through AWBIBANFile, the 15-digit one through AWBFile.
-        For Each pain In {Convert(Dated, FileType.AWBOtherIBAN, FileType.Pain001),
-                          Convert(Dated.Replace("GR4201401000100001001000001", "100001001000001"), FileType.AWBOther, FileType.Pain001)}
-            Assert.Equal(2, Text.RegularExpressions.Regex.Matches(pain, "<ReqdExctnDt>2026-12-16</ReqdExctnDt>").Count)
+        Dim local As String = Convert(Dated, FileType.AWBOtherIBAN, FileType.AWBOther)
+        Assert.Equal(Dated.Replace("GR4201401000100001001000001", "100001001000001").Replace("GR9001401000100002000000003", "100002000000003").Replace("GR6301401000100002000000004", "100002000000004"), local)
+        For Each pain In {Convert(Dated, FileType.AWBOtherIBAN, FileType.Pain001), Convert(local, FileType.AWBOther, FileType.Pain001)}
+            Assert.Equal(2, Text.RegularExpressions.Regex.Matches(pain, "<ReqdExctnDt>" & Day.ToString("yyyy-MM-dd") & "</ReqdExctnDt>").Count)
             Assert.Contains("<IBAN>GR9001401000100002000000003</IBAN>", pain)
             Assert.Contains("<Issr>REASON04</Issr>", pain)
             Assert.Contains("<Ustrd>" & Space(20) & "Remittance text here ", pain)
             Assert.Contains("<Ustrd>" & Space(20) & "Second message ", pain)
+            Assert.Equal(Dated, Convert(pain.TrimStart(ChrW(&HFEFF)), FileType.Pain001, FileType.AWBOtherIBAN))
         Next
+        ' A pain.001 due today is an undated other-transfers file's.
+        Dim undated As String = Convert(Convert(Dated, FileType.AWBOtherIBAN, FileType.Pain001).Replace(Day.ToString("yyyy-MM-dd"), Date.Today.ToString("yyyy-MM-dd")).TrimStart(ChrW(&HFEFF)), FileType.Pain001, FileType.AWBOtherIBAN)
+        Assert.StartsWith("GR4201401000100001001000001" & vbTab & "00" & vbTab & "0002" & vbCrLf, undated)
         Dim gFile As GenericFile = Nothing
         Assert.Null(Convert(Dated, FileType.AWBPayrollIBAN, FileType.Pain001, gFile))
         Assert.Equal("Το αρχείο δεν είναι του τύπου που επιλέξατε.", gFile.ErrorMessageFriendly)

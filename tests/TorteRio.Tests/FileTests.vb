@@ -127,7 +127,8 @@ Public Class FileTests
         IO.File.WriteAllText(txt, "100002101000001" & vbTab & Format(day, "dd/MM/yyyy") & vbTab & "0002" & vbCrLf &
                              "100002000000003" & vbTab & "10,00" & vbTab & "REASON04" & vbTab & "Remittance text here" & vbCrLf &
                              "GR6301401000100002000000004" & vbTab & "20,00" & vbTab & "REASON2" & vbTab & "Second message" & vbCrLf)
-        For Each name In {txt, saved}
+        Dim savedXml As String = IO.Path.ChangeExtension(saved, ".xml")
+        For Each name In {txt, saved, savedXml}
             ProgramRun.Run(Sub()
                                ProgramRun.NextFile = name
                                mainForm.mnuOpenFileItemSelectedDate.PerformClick()
@@ -137,13 +138,21 @@ Public Class FileTests
                                Assert.Equal("GR9001401000100002000000003", mainForm.DebitAccount.Text)
                                Assert.Equal("REASON04", mainForm.ReasonFrom.Text)
                                Assert.Equal("Remittance text here", mainForm.REMITTANCEtxt.Text)
-                               If name = saved Then Return
+                               If name <> txt Then Return
                                ProgramRun.NextFile = saved
                                mainForm.mnuSaveFileItemLike.PerformClick()
                                Assert.True(FileSaved)
                            End Sub)
         Next
-        Dim pain As String = IO.File.ReadAllText(IO.Path.ChangeExtension(saved, ".xml"))
+        ' The dated file's pain.001 is not an other-transfers (00) file.
+        ProgramRun.Messages.Clear()
+        ProgramRun.Run(Sub()
+                           ProgramRun.NextFile = savedXml
+                           mainForm.mnuOpenFileItemOtherDirect.PerformClick()
+                           Assert.Equal(0, mainForm.AccountsFile.Items.Count)
+                       End Sub)
+        Assert.Contains(ProgramRun.Messages, Function(m) m.Contains("Το αρχείο που επιλέξατε δεν είναι τύπου"))
+        Dim pain As String = IO.File.ReadAllText(savedXml)
         Assert.Equal(2, Text.RegularExpressions.Regex.Matches(pain, "<ReqdExctnDt>" & Format(day, "yyyy-MM-dd") & "</ReqdExctnDt>").Count)
         Assert.Contains("<InstdAmt Ccy=""EUR"">20</InstdAmt>", pain)
         Assert.Contains("Second message", pain)
