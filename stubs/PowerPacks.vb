@@ -65,10 +65,18 @@ Namespace Global.Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6
     Public Module PrinterObjectConstants
         Public Const vbPRORPortrait As Short = 1
         Public Const vbPRORLandscape As Short = 2
+
+        ''' <summary>The installed printers, one Printer each.</summary>
+        Public ReadOnly Property Printers As IEnumerable(Of Printer)
+            Get
+                Return PrinterSettings.InstalledPrinters.Cast(Of String)().Select(Function(name) New Printer(name))
+            End Get
+        End Property
     End Module
 
     ''' <summary>
-    ''' Collects what is printed page by page and sends the pages to the default printer at EndDoc.
+    ''' Collects what is printed page by page and sends the pages to its printer (at first the
+    ''' default one) at EndDoc.
     ''' Where no printer is installed the pages (A4) are drawn all the same, into PNG files
     ''' (TorteRio_print_page1.png, ...) in the temporary folder, whose names LastPages holds.
     ''' </summary>
@@ -85,6 +93,14 @@ Namespace Global.Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6
         Public Property CurrentX As Single
         Public Property CurrentY As Single
         Public Shared ReadOnly Property LastPages As New List(Of String)
+        Public ReadOnly Property DeviceName As String = New PrinterSettings().PrinterName
+
+        Public Sub New()
+        End Sub
+
+        Friend Sub New(ByVal name As String)
+            DeviceName = name
+        End Sub
 
         Public Property Font As Font
             Get
@@ -108,7 +124,7 @@ Namespace Global.Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6
             Get
                 Dim size As New Size(11906, 16838)
                 If HasPrinter Then
-                    Dim paper As PaperSize = New PrinterSettings().DefaultPageSettings.PaperSize
+                    Dim paper As PaperSize = New PrinterSettings() With {.PrinterName = DeviceName}.DefaultPageSettings.PaperSize
                     size = New Size(paper.Width * 144 \ 10, paper.Height * 144 \ 10)
                 End If
                 Return If(Orientation = PrinterObjectConstants.vbPRORLandscape, New Size(size.Height, size.Width), size)
@@ -201,6 +217,7 @@ Namespace Global.Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6
             If HasPrinter Then
                 Dim pageIndex As Integer = 0
                 Dim doc As New PrintDocument()
+                doc.PrinterSettings.PrinterName = DeviceName
                 doc.DefaultPageSettings.Landscape = (Orientation = PrinterObjectConstants.vbPRORLandscape)
                 AddHandler doc.PrintPage,
                     Sub(sender As Object, e As PrintPageEventArgs)

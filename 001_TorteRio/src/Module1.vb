@@ -297,7 +297,7 @@ errorproc:
         BankCode = "014" 'Κωδικός τράπεζας
 
         ' Ελέγχει τον αριθμό με το ψηφίο ελέγχου
-        If validateCheckDigit(AccountNumber, BankCode) = True Then Return False
+        If validateCheckDigit(AccountNumber, BankCode) = False Then Return False
         Return True
 
     End Function

@@ -555,6 +555,12 @@ ErrLine:
 
             sLine = Mid(lNextOrder, 1, 1)
 
+            'A file with more lines than the arrays hold widens them, so the record limit stops it
+            If counter > UBound(myCheckRecords) Then
+                ReDim Preserve myCheckRecords(counter)
+                ReDim Preserve myCheckTheDate(counter)
+            End If
+
             'Every record can only start with "1"
             If (sLine <> "1") Then
                 Temp = Temp & CStr(counter) & ","
@@ -669,7 +675,7 @@ ErrLine:
                                 Else
 
                                     'Any other transfer day type is rejected
-                                    myCheckRecords(k) = ""
+                                    myCheckRecords(counter) = ""
                                     Temp = Temp & CStr(counter) & ","
                                     GoTo NextRecord
                                 End If
@@ -923,7 +929,7 @@ ErrLine:
 
         upperCaseAccents = "ΠΡ" & ChrW(&HF8FA) & "ΥΦΧΨΫάέήίμνξο"
 
-        codeUpperCaseAccents = "πρςστυφχψωϊϋόύώ'+CHR(255)"
+        codeUpperCaseAccents = "πρςστυφχψωϊϋόύώ" & ChrW(255)
 
         grchars = ""
         codegrchars = ChrW(143) & ChrW(144) & "°‘’""•–—κλαβγε'"

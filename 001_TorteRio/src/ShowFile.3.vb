@@ -71,12 +71,13 @@ Partial Friend Class ShowFile
                 ReasonFrom.Text = LTrim(RTrim(Mid(YouChoose, LookInCol2 + 1, LookInCol3 - LookInCol2 - 1)))
                 ' With a fourth tab, the text after the third tab is the second reason line and
                 ' the remittance text follows; without it, up to 20 characters after the third tab
-                ' are the second reason line.
+                ' are the second reason line and there is no remittance text.
                 If LookInCol4 > 0 Then 'if there is any second line of reason / remittance text
                     ReasonTo.Text = LTrim(RTrim(Mid(YouChoose, LookInCol3 + 1, LookInCol4 - LookInCol3 - 1)))
                     REMITTANCEtxt.Text = LTrim(RTrim(Mid(YouChoose, LookInCol4 + 1, 140)))
                 Else
                     ReasonTo.Text = LTrim(RTrim(Mid(YouChoose, LookInCol3 + 1, 20)))
+                    REMITTANCEtxt.Text = ""
                 End If
 
             Case "04"

@@ -27,13 +27,18 @@ Partial Friend Class ShowFile
         TransType = ""
         LastLine = ""
         On Error GoTo ErrHandler
-        CommonDialog2Print.ShowDialog()
+        ' Cancel prints nothing.
+        If CommonDialog2Print.ShowDialog() <> DialogResult.OK Then Exit Sub
         varFrom = CommonDialog2Print.PrinterSettings.FromPage
         varTo = CommonDialog2Print.PrinterSettings.ToPage
         copies = CommonDialog2Print.PrinterSettings.Copies
         ' Landscape is forced after the dialog closes, whatever the user chose in it.
         CommonDialog2Print.PrinterSettings.DefaultPageSettings.Landscape = True
 
+        ' The printer picked in the dialog prints.
+        For Each p As Printer In Printers
+            If p.DeviceName = CommonDialog2Print.PrinterSettings.PrinterName Then oPrinter = p
+        Next
         oPrinter.Orientation = PrinterObjectConstants.vbPRORLandscape
 
         oPrinter.Font = TextBox1.Font
@@ -144,9 +149,9 @@ Partial Friend Class ShowFile
                 End If
 
 
-                ' A page break happens only when the count lands exactly on maxlines - 4. The
-                ' count then restarts at 4, for the repeated heading and the blank line after it.
-                If CountLines = (maxlines - 4) And (LastLine Is Nothing) = False Then
+                ' A page break happens when the count reaches maxlines - 4. The count then
+                ' restarts at 4, for the repeated heading and the blank line after it.
+                If CountLines >= (maxlines - 4) And (LastLine Is Nothing) = False Then
                     CountLines = 4
                     oPrinter.CurrentX = (oPrinter.ScaleWidth / 2) - (oPrinter.TextWidth(LastLine) / 2)
                     oPrinter.CurrentY = Int(oPrinter.ScaleHeight - 3 * oPrinter.TextHeight("X"))
@@ -167,9 +172,9 @@ Partial Friend Class ShowFile
             Next
 
 
-            ' When the last row exactly filled the page, the footer is printed and the total goes
+            ' When the last row filled the page, the footer is printed and the total goes
             ' on a page of its own with its own page number.
-            If CountLines = (maxlines - 4) Then
+            If CountLines >= (maxlines - 4) Then
                 LastLine = ""
                 oPrinter.CurrentX = (oPrinter.ScaleWidth / 2) - (oPrinter.TextWidth(LastLine) / 2)
                 oPrinter.CurrentY = Int(oPrinter.ScaleHeight - 3 * oPrinter.TextHeight("X"))
@@ -221,6 +226,8 @@ ErrHandler:
             Dim myAlert As Short = CShort(MsgBox("1111!" & Chr(13) & "Πατήστε Yes για να βγείτε χωρίς να το σώσετε ή " & Chr(13) & "πατήστε No αν θέλετε να επιστρέψετε στην φόρμα ώστε να το αποθηκεύσετε πριν κάνετε έξοδο", MsgBoxStyle.YesNo Or MsgBoxStyle.Question Or MsgBoxStyle.ApplicationModal, "Επιβεβαίωση εξόδου"))
 
             If myAlert = MsgBoxResult.Yes Then
+                ' The answer stands, so the closing event does not ask again.
+                FileSaved = True
                 Me.Close()
             End If
         End If
@@ -297,9 +304,9 @@ ErrHandler:
 			myAlert = CShort(MsgBox("Υπάρχουν αλλαγές στο αρχείο σας που δεν έχουν αποθηκευθεί!" & vbCrLf & "Πατήστε Yes για να για να κλείσετε την εφαρμογή χωρίς να αποθηκεύσετε το αρχείο ή" & vbCrLf & "πατήστε Νο αν θέλετε να επιστρέψετε στην φόρμα του αρχείου ώστε να το αποθηκεύσετε", MsgBoxStyle.YesNo Or MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2 Or MsgBoxStyle.ApplicationModal, "Επιβεβαίωση εξόδου"))
 
 
-			' No sets Cancel, which keeps the form open so the file can be saved.
+			' Yes lets the close go on; No sets Cancel, which keeps the form open so the file can be saved.
 			If myAlert = MsgBoxResult.Yes Then
-				Me.Close()
+				Cancel = False
 			Else
 				Cancel = True
 			End If

@@ -115,6 +115,7 @@ Public Class FileTests
                            Assert.Equal("GR6301401000100002000000004", mainForm.DebitAccount.Text)
                            Assert.Equal("75,50", mainForm.Amount.Text)
                            Assert.Equal("FEB", mainForm.ReasonTo.Text)
+                           Assert.Equal("", mainForm.REMITTANCEtxt.Text)
                        End Sub)
     End Sub
 

@@ -88,6 +88,11 @@ Public Class JobTests
                            mainForm.RemoveFromFile.PerformClick()
                            FileSaved = True
                            mainForm.TextBox1.Text = ""
+                           ' Cancel in the print dialog prints nothing.
+                           ProgramRun.PrintButton = "Cancel"
+                           GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mainForm.cmdPrintText, {EventArgs.Empty})
+                           Assert.Equal("", mainForm.TextBox1.Text)
+                           ProgramRun.PrintButton = "OK"
                            GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mainForm.cmdPrintText, {EventArgs.Empty})
                        End Sub)
         Dim printed As String = ""
@@ -141,6 +146,43 @@ Public Class JobTests
                            Assert.True(mainForm.AccountsFile.Visible)
                        End Sub)
     End Sub
+    <Fact>
+    Public Sub DisketteTextInTheDosCodePageIsConverted()
+        Dim source As String = IO.Path.Combine(FileTests.Folder, "diskette_dos.txt")
+        ' "ΜΙΣΘΟΙ 01/26" in the DOS Greek code page, as the Greek Windows code page shows it.
+        Dim dos As String = "‹" & ChrW(&H88) & "‘‡" & ChrW(&H8E) & ChrW(&H88) & " 01/26"
+        IO.File.WriteAllLines(source, {"00010000001260010001NORTHWIND SA         1EUR1990000000001                  2026",
+                                       "100101100002101000001161226000020000000022550                           20261216",
+                                       "20010000110000200000000300000150001 " & dos.PadRight(44),
+                                       "20010000210000200000000400000075500                                             "})
+        ProgramRun.Run(Sub()
+                           FileSaved = True
+                           ProgramRun.NextFile = source
+                           mainForm.mnuOpenFileFTPItemSalary.PerformClick()
+                           Assert.Contains(FileTests.Rows(), Function(r) r.Contains("ΜΙΣΘΟΙ 01/26"))
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ExitWithUnsavedChangesAsksOnce()
+        Dim e As New FormClosingEventArgs(CloseReason.UserClosing, False)
+        ProgramRun.Messages.Clear()
+        ProgramRun.Run(Sub()
+                           FileSaved = False
+                           ProgramRun.Answer = DialogResult.Yes
+                           GetType(Form).GetMethod("OnFormClosing", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mainForm, {e})
+                           FileSaved = True
+                       End Sub)
+        Assert.False(e.Cancel)
+        Assert.Single(ProgramRun.Messages)
+    End Sub
+
+    <Fact>
+    Public Sub CheckDigitAcceptsAListedAccountOnly()
+        Assert.True(CheckDigit("100002000000003"))
+        Assert.False(CheckDigit("100009999000003"))
+    End Sub
+
     <Fact>
     Public Sub DisketteBadRecordIsNamedByItsNumber()
         Dim source As String = IO.Path.Combine(FileTests.Folder, "diskette_bad.txt")

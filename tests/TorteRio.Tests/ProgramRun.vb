@@ -14,6 +14,8 @@ Public Class ProgramRun
     Public Shared Answer As DialogResult = DialogResult.Yes
     ''' <summary>The name the next open or save dialog is given; Nothing cancels it.</summary>
     Public Shared NextFile As String
+    ''' <summary>The button the print dialog is answered with.</summary>
+    Public Shared PrintButton As String = "OK"
     ''' <summary>The window's title when it first came up.</summary>
     Public Shared StartTitle As String
 
@@ -35,6 +37,8 @@ Public Class ProgramRun
                             If f IsNot mainForm AndAlso f.Modal AndAlso f.GetType().Name.Contains("MessageBox") Then
                                 Messages.Add(f.Text & ": " & CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
                                 f.DialogResult = If(f.Controls.Cast(Of Control)().Any(Function(c) c.Text = "No" OrElse c.Text = "&No"), Answer, DialogResult.OK)
+                            ElseIf f IsNot mainForm AndAlso f.Modal AndAlso f.GetType().Name = "DialogForm" AndAlso f.Text = "Print" Then
+                                f.Controls.OfType(Of Button)().First(Function(b) b.Text = PrintButton).PerformClick()
                             ElseIf f IsNot mainForm AndAlso f.Modal AndAlso f.GetType().Name = "DialogForm" Then
                                 Dim name As ComboBox = f.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
                                 If NextFile Is Nothing OrElse name Is Nothing Then
