@@ -43,14 +43,15 @@ Public Class Alpha002File : Inherits File
 
         listOfUcFile = Utils.File.LoadXMLAlphaFile(FileStream)
         For Each fileString As String In listOfUcFile
-            Dim newAlpha002 As New Alpha002
             ' Each string is parsed as a separate XML document. Malformed text throws here and
             ' stops the run, but records from earlier strings stay in the collection.
             XAlphaDoc = XDocument.Parse(fileString)
 
             ' A document with no "MndtInfrm" element adds nothing to the collection.
             For Each newMandateInformation As XElement In XAlphaDoc.Root.Descendants(ns + "MndtInfrm")
-                For Each GroupElement As XElement In XAlphaDoc.Root.Descendants(ns + "GrpHdr")
+                ' One record per block, holding that block's header and mandates.
+                Dim newAlpha002 As New Alpha002
+                For Each GroupElement As XElement In newMandateInformation.Descendants(ns + "GrpHdr")
                     Dim newGroupHeaderAlpha002 As New GroupHeaderAlpha002()
                     newGroupHeaderAlpha002.MsgId = GetXMLNodeValue(GroupElement, ns, "MsgId")
                     newGroupHeaderAlpha002.CreationDateTime = GetXMLNodeValue(GroupElement, ns, "CreDtTm")
@@ -64,7 +65,7 @@ Public Class Alpha002File : Inherits File
                     newAlpha002.GroupHeaderAlpha002 = newGroupHeaderAlpha002
 
                 Next
-                For Each MandInfElement As XElement In XAlphaDoc.Root.Descendants(ns + "MndtInf")
+                For Each MandInfElement As XElement In newMandateInformation.Descendants(ns + "MndtInf")
                     Dim newMandateInformation1 As New MandateInformation()
                     newMandateInformation1.PaymentMethod = GetXMLNodeValue(MandInfElement, ns, "PmtMtd")
                     newMandateInformation1.SequenceType = GetXMLNodeValue(MandInfElement, ns, "SeqTp")

@@ -304,15 +304,14 @@ Public Class DirectDebitIBAN_01
         ' The account is right-padded with spaces, unlike the header account.
         strSerializedRecord &= mCompanyAccount.PadRight(27, " "c)
         strSerializedRecord &= mContractID.PadRight(22, " "c)
-        strSerializedRecord &= mCustName.PadRight(20, " "c)
-        strSerializedRecord &= mCustSurnameCompanyName.PadRight(20, " "c)
+        strSerializedRecord &= mCustName.PadRight(20, " "c).Substring(0, 20)
+        strSerializedRecord &= mCustSurnameCompanyName.PadRight(20, " "c).Substring(0, 20)
         ' Cents, rounded to absorb binary error in the Double product: 123.45 gives 12345, written
         ' "000012345". Nine digits cap the amount at 9,999,999.99. Math.Round rounds halves to
         ' even.
         strSerializedRecord &= Math.Round(mAmount * 100).ToString().PadLeft(9, "0"c)
-        ' Padded with spaces, not zeros, unlike the sign date. A zero date is written as seven
-        ' spaces and "0".
-        strSerializedRecord &= mDebitDate.ToString().PadLeft(8, " "c)
+        ' A zero date is written as "00000000" and reads back as 0, as the sign date does.
+        strSerializedRecord &= mDebitDate.ToString().PadLeft(8, "0"c)
         strSerializedRecord &= mAwardType.PadRight(1, " "c)
         strSerializedRecord &= mPayRejectionCode.PadRight(1, " "c)
         ' A zero date is written as "00000000" and reads back as 0.

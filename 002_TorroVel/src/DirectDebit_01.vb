@@ -128,8 +128,8 @@ Public Class DirectDebit_01 : Inherits Record
         strOutput += mCustName.PadRight(20, " ")
         strOutput += mCustSurnameCompanyName.PadRight(20, " ")
         ' The amount is written back in cents: 123.45 becomes 12345, padded to 000012345.
-        strOutput += (mAmount * 100).ToString.PadLeft(9, "0")
-        strOutput += mDebitDate.ToString.PadLeft(8, " ")
+        strOutput += Math.Round(mAmount * 100).ToString("0").PadLeft(9, "0")
+        strOutput += mDebitDate.ToString.PadLeft(8, "0")
         strOutput += mAwardType.PadRight(1, " ")
         strOutput += mPayRejectionCode.PadRight(1, " ")
         strOutput += vbCrLf

@@ -60,7 +60,7 @@ Public Class DirectDebit_02 : Inherits Record
         ' PadLeft never truncates, so a count above 99999 widens the record.
         strOutput += mTotalRecords.ToString.PadLeft(5, "0")
         ' Converted back to cents: 1500.5 becomes 150050, zero-padded to 12 digits.
-        strOutput += (mTotalAmount * 100).ToString.PadLeft(12, "0")
+        strOutput += Math.Round(mTotalAmount * 100).ToString("0").PadLeft(12, "0")
         strOutput += mFiller.PadRight(82, " ")
         strOutput += vbCrLf
         Return strOutput

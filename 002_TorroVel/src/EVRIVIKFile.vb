@@ -105,7 +105,13 @@ Partial Public Class EVRIVIKFile
                             EVRIVIK_02.Deserialize(fileRow)
                             If EVRIVIK_02.Validate(fileRow) = True Then
                                 ''Φέρνει το EVRIVIK_01 με το αντίστοιχο γρουπ αποπληρωμής
-                                EVRIVIK_01 = Me.EVRIVIK_01.Where(Function(obj) obj.GroupIncNum = EVRIVIK_02.GroupIncNum).Select(Function(obj) obj).First
+                                EVRIVIK_01 = Me.EVRIVIK_01.Where(Function(obj) obj.GroupIncNum = EVRIVIK_02.GroupIncNum).Select(Function(obj) obj).FirstOrDefault
+                                ' A payment row with no group read before it is a record error of its line.
+                                If EVRIVIK_01 Is Nothing Then
+                                    HandleGenericError(TorroVel.ErrorSeverity.RecordError, 1, "EVRIVIKFile: No group record " & EVRIVIK_02.GroupIncNum & ".", "Λάθος εγγραφή: Γραμμή " & mCurrentRow.ToString & ". Δεν υπάρχει ομάδα αποπληρωμής " & EVRIVIK_02.GroupIncNum & ".")
+                                    mErrorListLog.Add(mErrorMessageFriendly)
+                                    Exit For
+                                End If
                                 ''Προσθέτει την εγγραφή EVRIVIK_02 στο EVRIVIK_01
                                 EVRIVIK_01.EVRIVIK_02.Add(EVRIVIK_02)
                             Else
@@ -129,8 +135,7 @@ Partial Public Class EVRIVIKFile
                 mCurrentRow += 1
             Next
         Catch ex As Exception
-            ' This also catches the critical throw from HandleRecordError and the failed group
-            ' lookup.
+            ' This also catches the critical throw from HandleRecordError.
             mErrorCode = 999
             mErrorMessage = ex.Message
             mErrorMessageFriendly = "Παρουσιάστηκε σφάλμα κατά την επεξεργασία του αρχείου. Παρακαλούμε ελέγξτε πάλι το αρχείο και δοκιμάστε ξανά."

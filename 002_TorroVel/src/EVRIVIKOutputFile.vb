@@ -93,9 +93,13 @@ Public Class EVRIVIKOutputFile
                             If objEVRIVIKOutput_02.Validate(strRow) Then
                                 ' A type 2 row joins the first group already read with the same
                                 ' GroupIncNum. That group must appear earlier in the file.
-                                ' Otherwise First throws and the catch below ends processing as
-                                ' critical.
-                                objSelectedEVRIVIKOutput_01 = (From m In Me.EVRIVIKOutput_01 Where m.GroupIncNum = objEVRIVIKOutput_02.GroupIncNum Select m).First
+                                objSelectedEVRIVIKOutput_01 = (From m In Me.EVRIVIKOutput_01 Where m.GroupIncNum = objEVRIVIKOutput_02.GroupIncNum Select m).FirstOrDefault
+                                ' A payment row with no group read before it is a record error of its line.
+                                If objSelectedEVRIVIKOutput_01 Is Nothing Then
+                                    HandleGenericError(TorroVel.ErrorSeverity.RecordError, 1, "EVRIVIKOutputFile: No group record " & objEVRIVIKOutput_02.GroupIncNum & ".", "Λάθος εγγραφή: Γραμμή " & mCurrentRow.ToString & ". Δεν υπάρχει ομάδα αποπληρωμής " & objEVRIVIKOutput_02.GroupIncNum & ".")
+                                    mErrorListLog.Add(mErrorMessageFriendly)
+                                    Exit For
+                                End If
                                 objSelectedEVRIVIKOutput_01.EVRIVIKOutput_02.Add(objEVRIVIKOutput_02)
                             Else
                                 If HandleRecordError(objEVRIVIKOutput_02) > 0 Then

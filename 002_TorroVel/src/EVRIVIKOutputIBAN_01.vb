@@ -154,7 +154,7 @@ Public Class EVRIVIKOutputIBAN_01
        strRecord &= mDebitDate.ToString.PadLeft(6, "0"c)
        strRecord &= mTotalCreditAccounts.ToString.PadLeft(5, "0"c)
        ' Written in cents: 1234.56 becomes 123456, written as 0000000123456.
-       strRecord &= (mTotalDebitAmount * 100).ToString.PadLeft(13, "0"c)
+       strRecord &= Math.Round(mTotalDebitAmount * 100).ToString("0").PadLeft(13, "0"c)
        strRecord &= mFiller2.PadLeft(27, " "c)
        strRecord &= mDebitDate8.ToString.PadLeft(8, "0"c)
        ' The account is left-aligned, while the fillers are right-aligned.

@@ -159,7 +159,7 @@ Public Class EVRIVIKOutputIBAN_02
         strRecord &= mFiller1.ToString.PadLeft(15, " "c)
         ' In cents within ten digits, so at most 99999999.99. For example, 250.75 becomes
         ' 25075, written as 0000025075.
-        strRecord &= (mCreditAmount * 100).ToString.PadLeft(10, "0"c)
+        strRecord &= Math.Round(mCreditAmount * 100).ToString("0").PadLeft(10, "0"c)
         strRecord &= mReasonIndicator.ToString.PadLeft(1, "0"c)
         strRecord &= mFiller2.ToString.PadLeft(1, " "c)
         strRecord &= mReason.PadRight(20, " "c)
@@ -169,7 +169,7 @@ Public Class EVRIVIKOutputIBAN_02
         strRecord &= mRejectionCode.ToString.PadLeft(3, "0"c)
         strRecord &= mRejectionDescription.PadRight(50, " "c)
         ' Thirteen digits of cents, the same width as the header total.
-        strRecord &= (mTransactionAmount * 100).ToString.PadLeft(13, "0"c)
+        strRecord &= Math.Round(mTransactionAmount * 100).ToString("0").PadLeft(13, "0"c)
         strRecord &= vbNewLine
         Return strRecord
     End Function

@@ -200,7 +200,7 @@ Public Class EVRIVIKOutput_01
         strResult &= mTotalCreditAccounts.ToString().PadLeft(5, "0"c)
         ' The amount is written in cents with no decimal point. For example, 1234.50 becomes
         ' "0000000123450".
-        strResult &= (mTotalDebitAmount * 100).ToString().PadLeft(13, "0"c)
+        strResult &= Math.Round(mTotalDebitAmount * 100).ToString("0").PadLeft(13, "0"c)
         strResult &= mFiller1.PadLeft(27, " "c)
         strResult &= mDebitDate8.ToString().PadLeft(8, "0"c)
         strResult &= mFiller2.ToString().PadLeft(66, " "c)
@@ -437,7 +437,7 @@ Public Class EVRIVIKOutput_02
         strResult &= mRecordIncNum.ToString().PadLeft(5, "0"c)
         strResult &= mCreditAccount.ToString().PadLeft(15, "0"c)
         ' Ten digits of cents, so the largest amount that keeps its width is 99,999,999.99.
-        strResult &= (mCreditAmount * 100).ToString().PadLeft(10, "0"c)
+        strResult &= Math.Round(mCreditAmount * 100).ToString("0").PadLeft(10, "0"c)
         strResult &= mReasonIndicator.ToString().PadLeft(1, "0"c)
         strResult &= mFiller1.ToString().PadLeft(1, " "c)
         ' Text fields are padded on the right so they stay left-aligned, as they were read.
@@ -445,7 +445,7 @@ Public Class EVRIVIKOutput_02
         strResult &= mFiller2.ToString().PadLeft(24, " "c)
         strResult &= mRejectionCode.ToString().PadLeft(3, "0"c)
         strResult &= mRejectionDescription.PadRight(50, " "c)
-        strResult &= (mTransactionAmount * 100).ToString().PadLeft(13, "0"c)
+        strResult &= Math.Round(mTransactionAmount * 100).ToString("0").PadLeft(13, "0"c)
         strResult &= vbCrLf
         Return strResult
     End Function

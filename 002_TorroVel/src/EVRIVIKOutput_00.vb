@@ -209,23 +209,23 @@ Public Class EVRIVIKOutput_00
             intIndex += intLength
         Next
 
-        ' Numeric slots are converted directly, with no "0" prefix. For example, "007" becomes 7,
-        ' and PadLeft writes it back as "007". RecType, PayrollYear and ReasonIndicator hold at
+        ' Numeric slots take a "0" prefix, so an all-blank slot reads as 0. For example, "007"
+        ' becomes 7, and PadLeft writes it back as "007". RecType, PayrollYear and ReasonIndicator hold at
         ' most two digits, so they fit a Byte.
-        mRecType = lstFields(0)
-        mGroupIncNum = lstFields(1)
-        mCustomerCode = lstFields(2)
-        mPayrollYear = lstFields(3)
-        mTapeNumber = lstFields(4)
-        mContractNumber = lstFields(5)
+        mRecType = "0" & lstFields(0)
+        mGroupIncNum = "0" & lstFields(1)
+        mCustomerCode = "0" & lstFields(2)
+        mPayrollYear = "0" & lstFields(3)
+        mTapeNumber = "0" & lstFields(4)
+        mContractNumber = "0" & lstFields(5)
         mReason = lstFields(6)
         mAbeyanceIndicator = lstFields(7)
-        mReasonIndicator = lstFields(8)
+        mReasonIndicator = "0" & lstFields(8)
         mCurrencyISOCode = lstFields(9)
         mServiceCode = lstFields(10)
-        mAlphanetID = lstFields(11)
+        mAlphanetID = "0" & lstFields(11)
         mFiller1 = lstFields(12)
-        mYear = lstFields(13)
+        mYear = "0" & lstFields(13)
         mFiller2 = lstFields(14)
 
     End Sub

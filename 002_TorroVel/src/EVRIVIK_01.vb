@@ -132,7 +132,7 @@ Public Class EVRIVIK_01
         strEVRIVIK_01 &= mTotalCreditAccounts.ToString.PadLeft(5, "0")
         ' The amount is written in hundredths with no decimal point, so 123.45 becomes
         ' 0000000012345.
-        strEVRIVIK_01 &= (mTotalDebitAmount * 100).ToString.PadLeft(13, "0")
+        strEVRIVIK_01 &= Math.Round(mTotalDebitAmount * 100).ToString("0").PadLeft(13, "0")
         strEVRIVIK_01 &= mFiller1.PadLeft(27, " ")
         strEVRIVIK_01 &= mDebitDate8.ToString.PadLeft(8, "0")
         strEVRIVIK_01 &= vbNewLine

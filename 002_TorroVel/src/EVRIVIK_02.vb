@@ -121,7 +121,7 @@ Public Class EVRIVIK_02
         strEVRIVIK_02 &= mCreditAccount.PadLeft(15, "0")
         ' The amount is written in hundredths across 10 digits, so 123.45 becomes 0000012345 and
         ' the largest value that fits is 99999999.99.
-        strEVRIVIK_02 &= (mCreditAmount * 100).ToString.PadLeft(10, "0")
+        strEVRIVIK_02 &= Math.Round(mCreditAmount * 100).ToString("0").PadLeft(10, "0")
         strEVRIVIK_02 &= mReasonIndicator.ToString.PadLeft(1, "0")
         strEVRIVIK_02 &= mFiller1.ToString.PadLeft(1, " ")
         strEVRIVIK_02 &= mReason.PadRight(20, " ")

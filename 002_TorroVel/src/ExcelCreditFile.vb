@@ -76,7 +76,7 @@ Public Class ExcelCreditFile
    Else
     Me.ExcelCredit_00.FileCreationDate = Date.Now
    End If
-   Me.ExcelCredit_00.DebitAccount = mws.Cells("D7").StringValue
+   Me.ExcelCredit_00.DebitAccount = mws.Cells("D7").StringValue.Trim()
    ' Prefixing "0" turns an empty cell into 0 instead of an exception. For example, "" becomes "0"
    ' and gives 0, and "12.5" becomes "012.5" and gives 12.5.
    Me.ExcelCredit_00.TotalAmount = CDbl("0" & mws.Cells("D8").StringValue)

@@ -347,8 +347,7 @@ Public Class GenericFile
                         file = New ExcelCreditFile
                         SourceFileType = FileType.ExcelCredit
                     End If
-                Case FileType.ExcelDIAS
-                Case FileType.ExcelDIASIBAN
+                Case FileType.ExcelDIAS, FileType.ExcelDIASIBAN
                     file = New ExcelDIASIBANFile
                 Case FileType.EmporikiCredit
                     file = New EmporikiCreditFile

@@ -52,11 +52,16 @@ Partial Public Class MFAIBANFile : Inherits File
                         If objAMFAIBAN_02.Validate(strRow) Then
                             GroupIncNum = objAMFAIBAN_02.GroupIncNum
                             ' A credit line must come after its debit group with the same
-                            ' GroupIncNum. First throws if there is none yet. If the number
-                            ' repeats, the earliest group wins.
+                            ' GroupIncNum. If the number repeats, the earliest group wins.
                             objAMFAIBAN_01 = (From r1 In MFAIBAN_01
                                     Where r1.GroupIncNum = GroupIncNum
-                                    Select r1).First
+                                    Select r1).FirstOrDefault
+                            ' A payment row with no group read before it is a record error of its line.
+                            If objAMFAIBAN_01 Is Nothing Then
+                                HandleGenericError(TorroVel.ErrorSeverity.RecordError, 1, "MFAIBANFile: No group record " & GroupIncNum & ".", "Λάθος εγγραφή: Γραμμή " & mCurrentRow.ToString & ". Δεν υπάρχει ομάδα αποπληρωμής " & GroupIncNum & ".")
+                                mErrorListLog.Add(mErrorMessageFriendly)
+                                Exit For
+                            End If
 
                             objAMFAIBAN_01.MFAIBAN_02.Add(objAMFAIBAN_02)
                         Else

@@ -152,7 +152,7 @@ Public Class MFAIBAN_01
         strResult &= Me.mTotalCreditAccounts.ToString.PadLeft(5, "0"c)
         ' The amount is written as whole cents, so 123.45 becomes "12345" and is zero-padded to 13
         ' digits.
-        strResult &= (Me.mTotalDebitAmount * 100).ToString.PadLeft(13, "0"c)
+        strResult &= Math.Round(Me.mTotalDebitAmount * 100).ToString("0").PadLeft(13, "0"c)
         strResult &= Me.mFiller2.PadLeft(27, " "c)
         strResult &= Me.mDebitDate8.ToString.PadLeft(8, "0"c)
         strResult &= Me.mDebitAccount.PadRight(27, " "c)

@@ -138,7 +138,7 @@ Public Class MFAIBAN_02
         strResult &= Me.mFiller1.ToString.PadLeft(15, " "c)
         ' The amount is written in whole cents over 10 digits, so 1234.56 becomes "0000123456". An
         ' amount needing more than 10 digits widens the line.
-        strResult &= (Me.mCreditAmount * 100).ToString.PadLeft(10, "0"c)
+        strResult &= Math.Round(Me.mCreditAmount * 100).ToString("0").PadLeft(10, "0"c)
         strResult &= Me.mReasonIndicator.ToString.PadLeft(1, "0"c)
         ' The one-character filler is right-aligned. Reason, CreditAccount and RemittanceInfo are
         ' left-aligned.

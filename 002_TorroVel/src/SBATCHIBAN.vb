@@ -382,10 +382,10 @@ Public Class SBATCHIBAN_10
     strResult &= mValEur.ToString.PadLeft(8, "0")
     strResult &= mAvailableDate.ToString.PadLeft(8, "0")
     ' The amount is held with two decimals and written as whole hundredths in 18 digits.
-    ' Example: 12.34 becomes 1234, written as "000000000000001234". The value must have no more
-    ' than two decimals so the product is whole, or the text would hold a decimal separator.
-    strResult &= (mAmount * 100).ToString.PadLeft(18, "0")
-    strResult &= (mFinalAmount * 100).ToString.PadLeft(18, "0")
+    ' Example: 12.34 becomes 1234, written as "000000000000001234". The product is rounded to
+    ' whole hundredths, so the text holds digits only.
+    strResult &= Math.Round(mAmount * 100).ToString("0").PadLeft(18, "0")
+    strResult &= Math.Round(mFinalAmount * 100).ToString("0").PadLeft(18, "0")
     strResult &= mAmountEuroFlag.ToString.PadLeft(1, "0")
     strResult &= (If(mJustification IsNot Nothing, mJustification.PadRight(20, " "), "".PadRight(20, " "))).ToString
     strResult &= mJustificationCode.ToString.PadLeft(6, "0")
@@ -1036,8 +1036,8 @@ Public Class SBATCHIBAN_20
     strResult &= mDCIndicator.ToString.PadLeft(1, "0")
     strResult &= mValEur.ToString.PadLeft(8, "0")
     strResult &= mAvailableDate.ToString.PadLeft(8, "0")
-    strResult &= (mAmount * 100).ToString.PadLeft(18, "0")
-    strResult &= (mFinalAmount * 100).ToString.PadLeft(18, "0")
+    strResult &= Math.Round(mAmount * 100).ToString("0").PadLeft(18, "0")
+    strResult &= Math.Round(mFinalAmount * 100).ToString("0").PadLeft(18, "0")
     strResult &= mAmountEuroFlag.ToString.PadLeft(1, "0")
     strResult &= (If(mJustification IsNot Nothing, mJustification.PadRight(20, " "), "".PadRight(20, " "))).ToString
     strResult &= mJustificationCode.ToString.PadLeft(6, "0")
@@ -1058,8 +1058,8 @@ Public Class SBATCHIBAN_20
     strResult &= (If(mPSDLiteral IsNot Nothing, mPSDLiteral.PadRight(120, " "), "".PadRight(120, " "))).ToString
     strResult &= (If(mPSDRemittanceInfo IsNot Nothing, mPSDRemittanceInfo.PadRight(140, " "), "".PadRight(140, " "))).ToString
     ' Same whole-hundredths rule as Amount: 50.5 is written as 5050, zero-padded to 18 digits.
-    strResult &= (mAmountXN * 100).ToString.PadLeft(18, "0")
-    strResult &= (mAmountEur * 100).ToString.PadLeft(18, "0")
+    strResult &= Math.Round(mAmountXN * 100).ToString("0").PadLeft(18, "0")
+    strResult &= Math.Round(mAmountEur * 100).ToString("0").PadLeft(18, "0")
     strResult &= (If(mFiller IsNot Nothing, mFiller.PadRight(32, " "), "".PadRight(32, " "))).ToString
     strResult &= vbCrLf
 

@@ -229,8 +229,8 @@ Public Class SBATCH_10
         strOutput += mAvailableDate.ToString.PadLeft(8, "0")
         ' Amounts are held in currency units and written in hundredths. For example, 12.5 becomes
         ' 1250, padded to "000000000000001250".
-        strOutput += ((mAmount * 100).ToString).PadLeft(18, "0")
-        strOutput += ((mFinalAmount * 100).ToString).PadLeft(18, "0")
+        strOutput += Math.Round(mAmount * 100).ToString("0").PadLeft(18, "0")
+        strOutput += Math.Round(mFinalAmount * 100).ToString("0").PadLeft(18, "0")
         strOutput += mAmountEuroFlag.ToString.PadLeft(1, "0")
         strOutput += (If(mJustification IsNot Nothing, mJustification.PadRight(20, " "), New String(" ", 20))).ToString
         strOutput += mJustificationCode.ToString.PadLeft(6, "0")

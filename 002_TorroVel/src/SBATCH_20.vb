@@ -262,8 +262,8 @@ Public Class SBATCH_20
         strRecord &= mValEur.ToString.PadLeft(8, "0")
         strRecord &= mAvailableDate.ToString.PadLeft(8, "0")
         ' Amounts are written in cents: 12.5 becomes 1250, padded to "000000000000001250".
-        strRecord &= (mAmount * 100).ToString.PadLeft(18, "0")
-        strRecord &= (mFinalAmount * 100).ToString.PadLeft(18, "0")
+        strRecord &= Math.Round(mAmount * 100).ToString("0").PadLeft(18, "0")
+        strRecord &= Math.Round(mFinalAmount * 100).ToString("0").PadLeft(18, "0")
         strRecord &= mAmountEuroFlag.ToString.PadLeft(1, "0")
         strRecord &= If(mJustification Is Nothing, New String(" ", 20).ToString, mJustification.PadRight(20, " "))
         strRecord &= mJustificationCode.ToString.PadLeft(6, "0")

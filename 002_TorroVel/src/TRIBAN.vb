@@ -773,9 +773,9 @@ Public Class TRIBAN_400
         strSerializedTRIBAN_400 &= mRecType.PadLeft(3, "0"c)
         strSerializedTRIBAN_400 &= mCreditAccount.PadRight(34, " "c)
         ' Amounts are written in hundredths with no decimal point. For example, 123.45 becomes
-        ' 12345, padded to "000000000012345". The field holds digits only when the amount times
-        ' 100 comes out as a whole number.
-        strSerializedTRIBAN_400 &= (mCreditAmount * 100).ToString.PadLeft(15, "0"c)
+        ' 12345, padded to "000000000012345". The product is rounded to whole hundredths, so the
+        ' field holds digits only.
+        strSerializedTRIBAN_400 &= Math.Round(mCreditAmount * 100).ToString("0").PadLeft(15, "0"c)
         strSerializedTRIBAN_400 &= mReceptionBank.ToString.PadLeft(3, "0"c)
         strSerializedTRIBAN_400 &= mBICReceptionBank.PadRight(11, " "c)
         strSerializedTRIBAN_400 &= mDetailedCreditReason.PadRight(20, " "c)
@@ -794,8 +794,8 @@ Public Class TRIBAN_400
         strSerializedTRIBAN_400 &= mExpensesIndicator.PadRight(3, " "c)
         ' The fees follow the same hundredths rule as CreditAmount; 2.5 is written as
         ' "000000000000250".
-        strSerializedTRIBAN_400 &= ((mAlphaBankFees) * 100).ToString.PadLeft(15, "0"c)
-        strSerializedTRIBAN_400 &= ((mFees) * 100).ToString.PadLeft(15, "0"c)
+        strSerializedTRIBAN_400 &= Math.Round(mAlphaBankFees * 100).ToString("0").PadLeft(15, "0"c)
+        strSerializedTRIBAN_400 &= Math.Round(mFees * 100).ToString("0").PadLeft(15, "0"c)
         strSerializedTRIBAN_400 &= mFiller.PadRight(133, " "c)
         Return strSerializedTRIBAN_400
     End Function
@@ -994,15 +994,15 @@ Public Class TRIBAN_700
         strSerializedTRIBAN_700 &= mTotalRecords.ToString.PadLeft(7, "0"c)
         ' This follows the same hundredths rule as TRIBAN_400: a total of 1500.5 is written as
         ' "000000000150050".
-        strSerializedTRIBAN_700 &= ((mTotalAmount) * 100).ToString.PadLeft(15, "0"c)
+        strSerializedTRIBAN_700 &= Math.Round(mTotalAmount * 100).ToString("0").PadLeft(15, "0"c)
         strSerializedTRIBAN_700 &= mTotalAlphaBankPayments.ToString.PadLeft(7, "0"c)
-        strSerializedTRIBAN_700 &= ((mTotalAlphaBankPaymentsAmount) * 100).ToString.PadLeft(15, "0"c)
+        strSerializedTRIBAN_700 &= Math.Round(mTotalAlphaBankPaymentsAmount * 100).ToString("0").PadLeft(15, "0"c)
         strSerializedTRIBAN_700 &= mTotalDiasPayments.ToString.PadLeft(7, "0"c)
-        strSerializedTRIBAN_700 &= ((mTotalDiasPaymentsAmount) * 100).ToString.PadLeft(15, "0"c)
+        strSerializedTRIBAN_700 &= Math.Round(mTotalDiasPaymentsAmount * 100).ToString("0").PadLeft(15, "0"c)
         strSerializedTRIBAN_700 &= mTotalRejections.ToString.PadLeft(7, "0"c)
-        strSerializedTRIBAN_700 &= ((mTotalRejectionsAmount) * 100).ToString.PadLeft(15, "0"c)
-        strSerializedTRIBAN_700 &= ((mTotalAlphaBankFees) * 100).ToString.PadLeft(15, "0"c)
-        strSerializedTRIBAN_700 &= ((mTotalDiasFees) * 100).ToString.PadLeft(15, "0"c)
+        strSerializedTRIBAN_700 &= Math.Round(mTotalRejectionsAmount * 100).ToString("0").PadLeft(15, "0"c)
+        strSerializedTRIBAN_700 &= Math.Round(mTotalAlphaBankFees * 100).ToString("0").PadLeft(15, "0"c)
+        strSerializedTRIBAN_700 &= Math.Round(mTotalDiasFees * 100).ToString("0").PadLeft(15, "0"c)
         strSerializedTRIBAN_700 &= mFiller.PadRight(379, " "c)
         Return strSerializedTRIBAN_700
     End Function

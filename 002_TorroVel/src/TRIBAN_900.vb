@@ -182,15 +182,15 @@ Public Class TRIBAN_900
       retVal += mTotalGroups.ToString().PadLeft(7, "0"c)
       ' Amounts are written in hundredths with no decimal point. For example, 2.5 becomes 250,
       ' padded to "000000000000250".
-      retVal += (mTotalAmount * 100).ToString().PadLeft(15, "0"c)
+      retVal += Math.Round(mTotalAmount * 100).ToString("0").PadLeft(15, "0"c)
       retVal += mTotalAlphaBankPayments.ToString().PadLeft(7, "0"c)
-      retVal += (mTotalAlphaBankPaymentsAmount * 100).ToString().PadLeft(15, "0"c)
+      retVal += Math.Round(mTotalAlphaBankPaymentsAmount * 100).ToString("0").PadLeft(15, "0"c)
       retVal += mTotalDiasPayments.ToString().PadLeft(7, "0"c)
-      retVal += (mTotalDiasPaymentsAmount * 100).ToString().PadLeft(15, "0"c)
+      retVal += Math.Round(mTotalDiasPaymentsAmount * 100).ToString("0").PadLeft(15, "0"c)
       retVal += mTotalRejections.ToString().PadLeft(7, "0"c)
-      retVal += (mTotalRejectionsAmount * 100).ToString().PadLeft(15, "0"c)
-      retVal += (mTotalAlphaBankFees * 100).ToString().PadLeft(15, "0"c)
-      retVal += (mTotalDiasFees * 100).ToString().PadLeft(15, "0"c)
+      retVal += Math.Round(mTotalRejectionsAmount * 100).ToString("0").PadLeft(15, "0"c)
+      retVal += Math.Round(mTotalAlphaBankFees * 100).ToString("0").PadLeft(15, "0"c)
+      retVal += Math.Round(mTotalDiasFees * 100).ToString("0").PadLeft(15, "0"c)
       ' The filler is 374 here, not 379, to leave room for the 5-digit checksum: 121 + 374 + 5
       ' = 500.
       retVal += mFiller.PadRight(374, " "c)

@@ -1,12 +1,11 @@
 Partial Public Class Utils
     Public Class Validation
         ''' <summary>
-        ''' The pattern is unanchored, so any string containing 15 consecutive digits passes, even
-        ''' with more digits or text around them.
+        ''' The whole string must be 15 digits.
         ''' </summary>
         Public Shared Function ValidateLocalAccount(ByVal strAccount As String) As Boolean
             Dim Result As String = String.Empty
-            Dim rx = New Text.RegularExpressions.Regex("[0-9]{15}")
+            Dim rx = New Text.RegularExpressions.Regex("^[0-9]{15}$")
             Return rx.IsMatch(strAccount)
         End Function
     End Class

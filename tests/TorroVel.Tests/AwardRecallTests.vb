@@ -27,6 +27,13 @@ Public Class AwardRecallTests
         Assert.All(iban, Sub(l) Assert.Equal(200, l.Length))
         Assert.StartsWith("1000GR3501402340234567890123456MANDATE0002", iban(2))
         Assert.StartsWith("200002 ", iban(3))
+
+        ' Two blocks of mandates give each mandate once.
+        Dim text As String = Encoding.UTF8.GetString(xml)
+        Dim block As String = text.Substring(text.IndexOf("<MndtInfrm>"), text.IndexOf("</Document>") - text.IndexOf("<MndtInfrm>"))
+        Dim two() As Byte = Encoding.UTF8.GetBytes(text.Replace("</Document>", block.Replace("MANDATE0002", "MANDATE0003") & "</Document>"))
+        Dim both() As String = Lines(ConversionTests.Convert(two, FileType.Alpha002, FileType.AwardRecall))
+        Assert.Equal({"MANDATE0001", "MANDATE0002", "MANDATE0001", "MANDATE0003"}, both.Where(Function(l) l.StartsWith("1")).Select(Function(l) l.Substring(19, 11)))
     End Sub
 
     <Fact>

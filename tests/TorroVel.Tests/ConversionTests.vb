@@ -44,8 +44,10 @@ Public Class ConversionTests
         Assert.Null(Convert(Data("13_EVRIVIK_EVRIVIK_badheader.txt"), FileType.EVRIVIK, FileType.Pain001, gFile))
         Assert.Equal(1, gFile.ErrorCode)
         Assert.StartsWith("Λάθος εγγραφή: Γραμμή 1. EVRIVIK00", gFile.ErrorMessageFriendly)
+        ' A payment row before any group row is named by its line.
         Assert.Null(Convert(Data("15_EVRIVIK_EVRIVIK_orphan02.txt"), FileType.EVRIVIK, FileType.Pain001, gFile))
-        Assert.Equal(999, gFile.ErrorCode)
+        Assert.Equal(1, gFile.ErrorCode)
+        Assert.StartsWith("Λάθος εγγραφή: Γραμμή 2.", gFile.ErrorMessageFriendly)
     End Sub
 
     <Fact>
@@ -65,6 +67,10 @@ Public Class ConversionTests
         Assert.Contains("<IBAN>GR1701401230123456789012345</IBAN>", Convert(Data("31_EVRIVIKOutputIBAN_EVRIVIKOutputIBAN.txt"), FileType.EVRIVIKOutputIBAN, FileType.Pain001))
         Dim output() As Byte = Data("40_EVRIVIKOutput_EVRIVIKOutput.txt")
         Assert.Equal(Cp1253.GetString(output), Convert(output, FileType.EVRIVIKOutput, FileType.EVRIVIKOutput))
+        ' A header cut short before its year reads the year as 0.
+        Dim text As String = Cp1253.GetString(output)
+        Dim cut As String = text.Substring(0, 76) & text.Substring(text.IndexOf(vbCrLf))
+        Assert.StartsWith(text.Substring(0, 76) & "0000", Convert(Cp1253.GetBytes(cut), FileType.EVRIVIKOutput, FileType.EVRIVIKOutput))
     End Sub
 
     <Fact>
@@ -114,6 +120,14 @@ Public Class ConversionTests
         Assert.Contains("<NbOfTxs>2</NbOfTxs><CtrlSum>300.5</CtrlSum>", pain008)
         Assert.Contains("<InstdAmt Ccy=""EUR"">100.25</InstdAmt>", pain008)
         Assert.Equal(Strip(pain008), Strip(Convert(Encoding.UTF8.GetBytes(pain008), FileType.Pain008, FileType.Pain008)))
+
+        ' A blank debit date is written as zeros and reads back.
+        Dim undated() As Byte = Cp1253.GetBytes(Cp1253.GetString(source).Replace("202403101 ", "        1 "))
+        For Each target In {FileType.DirectDebit, FileType.DirectDebitIBAN}
+            Dim written As String = Convert(undated, FileType.DirectDebit, target)
+            Assert.Contains("00000000" & "1 ", written)
+            Assert.Equal(written, Convert(Cp1253.GetBytes(written), target, target))
+        Next
     End Sub
 
     <Fact>

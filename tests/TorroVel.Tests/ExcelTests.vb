@@ -59,8 +59,10 @@ Public Class ExcelTests
         Next
         ' A 15-digit account in an IBAN sheet falls back to the 15-digit class.
         Assert.Contains("<IBAN>GR3101401010101002002000123</IBAN>", ConversionTests.Convert(Sheet(False), FileType.ExcelCreditIBAN, FileType.Pain001))
-        Assert.Null(ConversionTests.Convert(Sheet(False, "12345"), FileType.ExcelCredit, FileType.Pain001, gFile))
-        Assert.Equal("Cell D7 has an invalid account type.", gFile.ErrorMessage)
+        For Each account In {"12345", "1010020020001234"}
+            Assert.Null(ConversionTests.Convert(Sheet(False, account), FileType.ExcelCredit, FileType.Pain001, gFile))
+            Assert.Equal("Cell D7 has an invalid account type.", gFile.ErrorMessage)
+        Next
     End Sub
     <Fact>
     Public Sub SheetsFromASpreadsheetProgramRead()
@@ -123,6 +125,7 @@ Public Class ExcelTests
         Assert.Contains("<BIC>ETHNGRAAXXX</BIC></FinInstnId></CdtrAgt><Cdtr><Nm>ΝΙΚΟΛΑΟΥ</Nm>", pain)
         Assert.Contains("<Purp><Cd>SUPP</Cd></Purp>", pain)
         Assert.Contains("<Ustrd>ΤΙΜΟΛΟΓΙΟ           Τιμολόγιο 15", pain)
+        Assert.Contains("<NbOfTxs>2</NbOfTxs><CtrlSum>1599.75</CtrlSum>", ConversionTests.Convert(dias, FileType.ExcelDIAS, FileType.Pain001))
 
         Dim again As Worksheet = Read(New GenericFile().Convert(New IO.MemoryStream(dias), FileType.ExcelDIASIBAN, FileType.ExcelDIASIBAN))
         Assert.Equal("1599,75", again.Cells("D10").StringValue)
