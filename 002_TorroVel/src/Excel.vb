@@ -409,7 +409,7 @@ Partial Public Class Utils
                     result = "Λάθος τιμή κατηγορίας πληρωμών"
                 Case "AM06"
                     result = "Λανθασμένο ελάχιστο όριο ποσού"
-                Case "AC01"
+                Case "AC03"
                     result = "Λανθασμένος IBAN"
                 Case "DT01"
                     result = "Ημερομηνία αξίας αποστέλλουσας εκτός ορίων"

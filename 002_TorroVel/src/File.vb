@@ -467,8 +467,8 @@ Public MustInherit Class File
                     result = True
                 Else
                     ' The IBAN is read at offset 80 for 27 characters. A line of 81 to 106
-                    ' characters throws here, because Substring needs at least 107.
-                    Dim accountNumberIban As String = recList(1).Substring(80, 27)
+                    ' characters is padded, so its IBAN fails the check below.
+                    Dim accountNumberIban As String = recList(1).PadRight(107).Substring(80, 27)
 
                     ' The IBAN layout is accepted only when the line is at most 247 characters
                     ' long and the IBAN passes the GR/GalroTor check. Any other line falls back to

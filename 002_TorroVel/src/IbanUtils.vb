@@ -159,6 +159,10 @@ Public Class IbanUtils
       ' Moves the country letters (as digits) and the check digits behind the account part, so
       ' a correctly built IBAN leaves remainder 1.
       Dim temporalTextForCheckSumSum As String = IbanAccount.Substring(4) + GetCountryCode(IbanAccount.Substring(0, 2)) + IbanAccount.Substring(2, 2)
+      ' An account part with a letter or a space is no IBAN.
+      If temporalTextForCheckSumSum.Any(Function(c) c < "0"c OrElse c > "9"c) Then
+         Return False
+      End If
 
 
       Dim firstPart As String = temporalTextForCheckSumSum.Substring(0, 9)

@@ -328,7 +328,9 @@ Public Class Pain001File
             ' PmtMtd and the SEPA service level are always these fixed values. The input's
             ' values are not read.
             sbuilder.Append("<PmtMtd>TRF</PmtMtd>")
-            sbuilder.Append("<BtchBookg>" & paymentGroup.BatchBooking.XMLSanitize() & "</BtchBookg>") 'pain001.PmtInf.BtchBookg
+            If paymentGroup.BatchBooking IsNot Nothing Then
+                sbuilder.Append("<BtchBookg>" & paymentGroup.BatchBooking.XMLSanitize() & "</BtchBookg>") 'pain001.PmtInf.BtchBookg
+            End If
             If paymentGroup.NumberOfTxons IsNot Nothing Then
                 sbuilder.Append("<NbOfTxs>" & paymentGroup.NumberOfTxons & "</NbOfTxs>") 'pain001.PmtInf.NbofTxs
             End If

@@ -157,7 +157,9 @@ Public Class Pain008File
 			sb.Append("<PmtInf>")
 			sb.Append("<PmtInfId>" & pmtInf.PaymentInfoId.XMLSanitize() & "</PmtInfId>")
 			sb.Append("<PmtMtd>" & pmtInf.PaymentMethod.XMLSanitize() & "</PmtMtd>")
-			sb.Append("<BtchBookg>" & pmtInf.BatchBooking.XMLSanitize() & "</BtchBookg>")
+			If pmtInf.BatchBooking IsNot Nothing Then
+				sb.Append("<BtchBookg>" & pmtInf.BatchBooking.XMLSanitize() & "</BtchBookg>")
+			End If
 			sb.Append("<PmtTpInf>")
 			sb.Append("<SvcLvl>")
 			sb.Append("<Cd>" & pmtInf.PaymentTypeInfoServiceLevelCode.XMLSanitize() & "</Cd>")

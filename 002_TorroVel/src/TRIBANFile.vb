@@ -303,9 +303,6 @@ Partial Public Class TRIBANFile
                             .OriginalGroupInfoMsgId += TRIBAN_200(0).CustomerCode.ToString.PadLeft(15, "0")
 
                             .OriginalGroupInfoMsgNmId = "pain.001"
-                            ' Set from the 300 record that created the group. 400 records from
-                            ' other 300s that later join the group do not change it.
-                            .NumberOfTxons = triban_300Ent.TRIBAN_400.Count
                             .PaymentInfoCancellation = "false"
                         End With
                         camtFile.OriginalPaymentInfoAndCancellation.Add(currPaymentCancellation)
@@ -393,6 +390,8 @@ Partial Public Class TRIBANFile
                     End With
 
                     currPaymentCancellation.TransactionInformation.Add(underlyingTransInfo)
+                    ' The group counts the transactions placed in it, from whichever 300 record.
+                    currPaymentCancellation.NumberOfTxons = currPaymentCancellation.TransactionInformation.Count
                 Next
             Next
         Next

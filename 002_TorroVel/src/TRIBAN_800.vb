@@ -38,7 +38,7 @@ Public Class TRIBAN_800
    Private mTotalDiasFees As Double
 
 
-   Private mFiller As String
+   Private mFiller As String = String.Empty
 
    Public Property RecType As String
       Get

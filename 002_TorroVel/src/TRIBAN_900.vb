@@ -38,7 +38,7 @@ Public Class TRIBAN_900
    Private mTotalDiasFees As Double
 
 
-   Private mFiller As String
+   Private mFiller As String = String.Empty
 
 
    Private mFileCheckSum As Integer

@@ -102,6 +102,17 @@ Public Class ConversionTests
         Dim camt As String = Convert(Cp1253.GetBytes(text), FileType.TRIBAN, FileType.Camt055)
         Assert.Contains("<CtrlData><NbOfTxs>4</NbOfTxs></CtrlData>", camt)
         Assert.Contains("<Id>000000007654321</Id>", camt)
+
+        ' Two 400s of one 300 with different expenses go to two groups of one transaction each.
+        Dim split As String = Cp1253.GetString(Data("50_TRIBAN_TRIBAN.txt"))
+        Dim last As Integer = split.LastIndexOf(vbLf & "400") + 1
+        split = split.Remove(last + 334, 3).Insert(last + 334, "OUR")
+        Dim groups As String = Convert(Cp1253.GetBytes(split), FileType.TRIBAN, FileType.Camt055)
+        Assert.Equal(2, System.Text.RegularExpressions.Regex.Matches(groups, "<NbOfTxs>1</NbOfTxs>").Count)
+
+        ' Trailers filled through their properties write their whole width.
+        Assert.Equal(500, New TRIBAN_800 With {.RecType = "800"}.Serialize().Length)
+        Assert.Equal(500, New TRIBAN_900 With {.RecType = "900"}.Serialize().Length)
     End Sub
 
     Private Shared Function Strip(ByVal xml As String) As String
@@ -146,6 +157,11 @@ Public Class ConversionTests
         Dim again As String = Convert(Encoding.UTF8.GetBytes(pain), FileType.Pain001, FileType.Pain001)
         Assert.Contains("<NbOfTxs>2</NbOfTxs><CtrlSum>1500.25</CtrlSum><PmtTpInf>", again)
         Assert.Contains("<Cdtr><Nm>ΝΙΚΟΛΑΟΥ</Nm><Id><OrgId><Othr><Id>VAT123</Id>", again)
+        ' A group without the optional batch booking is written without it.
+        Dim unbooked As String = System.Text.RegularExpressions.Regex.Replace(pain, "<BtchBookg>[^<]*</BtchBookg>", "")
+        Dim rewritten As String = Convert(Encoding.UTF8.GetBytes(unbooked), FileType.Pain001, FileType.Pain001)
+        Assert.Contains("<NbOfTxs>2</NbOfTxs><CtrlSum>1500.25</CtrlSum><PmtTpInf>", rewritten)
+        Assert.DoesNotContain("<BtchBookg>", rewritten)
     End Sub
 
     <Fact>
