@@ -106,10 +106,9 @@ Partial Public Class EVRIVIKFile
                             If EVRIVIK_02.Validate(fileRow) = True Then
                                 ''Φέρνει το EVRIVIK_01 με το αντίστοιχο γρουπ αποπληρωμής
                                 EVRIVIK_01 = Me.EVRIVIK_01.Where(Function(obj) obj.GroupIncNum = EVRIVIK_02.GroupIncNum).Select(Function(obj) obj).FirstOrDefault
-                                ' A payment row with no group read before it is a record error of its line.
+                                ' A payment row with no group read before it stops at its line.
                                 If EVRIVIK_01 Is Nothing Then
-                                    HandleGenericError(TorroVel.ErrorSeverity.RecordError, 1, "EVRIVIKFile: No group record " & EVRIVIK_02.GroupIncNum & ".", "Λάθος εγγραφή: Γραμμή " & mCurrentRow.ToString & ". Δεν υπάρχει ομάδα αποπληρωμής " & EVRIVIK_02.GroupIncNum & ".")
-                                    mErrorListLog.Add(mErrorMessageFriendly)
+                                    HandleMissingGroup("EVRIVIKFile", EVRIVIK_02.GroupIncNum)
                                     Exit For
                                 End If
                                 ''Προσθέτει την εγγραφή EVRIVIK_02 στο EVRIVIK_01

@@ -94,10 +94,9 @@ Public Class EVRIVIKOutputFile
                                 ' A type 2 row joins the first group already read with the same
                                 ' GroupIncNum. That group must appear earlier in the file.
                                 objSelectedEVRIVIKOutput_01 = (From m In Me.EVRIVIKOutput_01 Where m.GroupIncNum = objEVRIVIKOutput_02.GroupIncNum Select m).FirstOrDefault
-                                ' A payment row with no group read before it is a record error of its line.
+                                ' A payment row with no group read before it stops at its line.
                                 If objSelectedEVRIVIKOutput_01 Is Nothing Then
-                                    HandleGenericError(TorroVel.ErrorSeverity.RecordError, 1, "EVRIVIKOutputFile: No group record " & objEVRIVIKOutput_02.GroupIncNum & ".", "Λάθος εγγραφή: Γραμμή " & mCurrentRow.ToString & ". Δεν υπάρχει ομάδα αποπληρωμής " & objEVRIVIKOutput_02.GroupIncNum & ".")
-                                    mErrorListLog.Add(mErrorMessageFriendly)
+                                    HandleMissingGroup("EVRIVIKOutputFile", objEVRIVIKOutput_02.GroupIncNum)
                                     Exit For
                                 End If
                                 objSelectedEVRIVIKOutput_01.EVRIVIKOutput_02.Add(objEVRIVIKOutput_02)

@@ -644,6 +644,15 @@ Public MustInherit Class File
         mErrorMessage = ErrorMessage
         mErrorMessageFriendly = ErrorMessageFriendly
     End Sub
+
+    ''' <summary>
+    ''' A payment row with no group read before it is a record error of its line, logged as
+    ''' HandleRecordError logs one.
+    ''' </summary>
+    Protected Sub HandleMissingGroup(ByVal fileClass As String, ByVal groupIncNum As Integer)
+        HandleGenericError(TorroVel.ErrorSeverity.RecordError, 1, fileClass & ": No group record " & groupIncNum & ".", "Λάθος εγγραφή: Γραμμή " & mCurrentRow.ToString & ". Δεν υπάρχει ομάδα αποπληρωμής " & groupIncNum & ".")
+        mErrorListLog.Add(mErrorMessageFriendly)
+    End Sub
 #End Region
 
 #Region " FileName for XML files "

@@ -56,10 +56,9 @@ Partial Public Class MFAIBANFile : Inherits File
                             objAMFAIBAN_01 = (From r1 In MFAIBAN_01
                                     Where r1.GroupIncNum = GroupIncNum
                                     Select r1).FirstOrDefault
-                            ' A payment row with no group read before it is a record error of its line.
+                            ' A payment row with no group read before it stops at its line.
                             If objAMFAIBAN_01 Is Nothing Then
-                                HandleGenericError(TorroVel.ErrorSeverity.RecordError, 1, "MFAIBANFile: No group record " & GroupIncNum & ".", "Λάθος εγγραφή: Γραμμή " & mCurrentRow.ToString & ". Δεν υπάρχει ομάδα αποπληρωμής " & GroupIncNum & ".")
-                                mErrorListLog.Add(mErrorMessageFriendly)
+                                HandleMissingGroup("MFAIBANFile", GroupIncNum)
                                 Exit For
                             End If
 
