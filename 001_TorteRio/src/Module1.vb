@@ -160,19 +160,19 @@ l01:
             Exit Sub
         End If
         Cursor.Current = Cursors.WaitCursor
-        Dim N As Boolean
-        N = True
+        Dim HeaderPending As Boolean
+        HeaderPending = True
 
         'Δημιουργεί αρχείο text ,
         Dim FileNumber As Short = FreeFile()
         FileOpen(FileNumber, mainForm.CommonDialog1Save.FileName, OpenMode.Output)
         For j = 0 To mainForm.AccountsFile.Items.Count - 1
-            If Not (IsDBNull(mainForm.AccountsFile.Items.Count)) And (Not LTrim(RTrim(GetItemString(mainForm.AccountsFile, CType(j, Integer)))) = "") Then
-                If N = True Then
+            If Not (IsDBNull(mainForm.AccountsFile.Items.Count)) And (Not LTrim(RTrim(GetItemString(mainForm.AccountsFile, j))) = "") Then
+                If HeaderPending = True Then
                     ' The header is written only before the first non-blank row, so blank rows
                     ' never come before it.
                     PrintLine(FileNumber, Header)
-                    N = False
+                    HeaderPending = False
                 End If
                 s = ""
                 Total = 1
@@ -180,28 +180,28 @@ l01:
                 ' Each tab-separated field is trimmed and re-joined, so padding added for display
                 ' in readfile is not saved.
                 For pos = 1 To 7
-                    position(pos) = InStr(Total, mainForm.AccountsFile.Items(j), Chr(9))
+                    position(pos) = InStr(Total, mainForm.AccountsFile.Items(j), vbTab)
                     If position(pos) > 0 Then
                         sAcName = Mid(mainForm.AccountsFile.Items(j), Total, position(pos) - Total)
                         If s = "" Then
                             s = s & LTrim(RTrim(sAcName))
                         Else
-                            s = s & Chr(9) & LTrim(RTrim(sAcName))
+                            s = s & vbTab & LTrim(RTrim(sAcName))
                         End If
 
                         Total = position(pos) + 1
                         ' When no tab follows, this is the last field. It is cut to 140 characters,
                         ' and a space is kept after it.
-                        If position(pos) > 0 And InStr(Total, mainForm.AccountsFile.Items(j), Chr(9)) <= 0 Then
+                        If position(pos) > 0 And InStr(Total, mainForm.AccountsFile.Items(j), vbTab) <= 0 Then
                             ' δημιουργείται το τελευταίο πεδίο της γραμμής
                             i = Total + 140
                             sAcName = Mid(mainForm.AccountsFile.Items(j), Total, i - Total)
-                            s = s & Chr(9) & LTrim(RTrim(sAcName)) & Chr(32)
+                            s = s & vbTab & LTrim(RTrim(sAcName)) & Chr(32)
                             ' For types 00 and 02 opened from a .txt file, a row with fewer than
                             ' four tabs gets one extra blank field.
                             If (sTransferType = "00" Or sTransferType = "02") And mainForm.CommonDialog1Open.FileName.ToUpper.Contains(".TXT") Then
-                                If s.Split(Chr(9)).Length - 1 < 4 Then
-                                    s += Chr(9) & Chr(32)
+                                If s.Split(vbTab).Length - 1 < 4 Then
+                                    s += vbTab & Chr(32)
                                 End If
                             End If
                             Exit For
@@ -228,7 +228,6 @@ l01:
         Dim mStream As New MemoryStream(Encoding.GetEncoding(1253).GetBytes(data))
         Dim bytes() As Byte = Nothing
         Dim gFile As New TorroVel.GenericFile
-        Dim bypass As Boolean = True
         Dim fTransferType As TorroVel.FileType
         ' Types 02 and 03 map to their own converter types, and 00 and 04 both map to others. Any
         ' other type keeps the enum's default value.
@@ -242,7 +241,7 @@ l01:
             Case "04"
                 fTransferType = TorroVel.FileType.AWBOtherIBAN
         End Select
-        gFile.ByPass737 = bypass
+        gFile.ByPass737 = True
         bytes = gFile.Convert(mStream, fTransferType, TorroVel.FileType.pain001)
         ' A conversion error falls through into errorproc. Err is not set then, the text file
         ' written above stays on disk, and FileSaved becomes False.
@@ -250,8 +249,7 @@ l01:
         Else
             ' The XML is written beside the text file, ".txt" becoming ".xml" in any case.
             FileOpen(FileNumber, Replace(mainForm.CommonDialog1Save.FileName, ".txt", ".xml", 1, -1, CompareMethod.Text), OpenMode.Output)
-            Dim a = System.Text.Encoding.UTF8.GetString(bytes)
-            Dim sStreamData As String = Mid(a, 2)
+            Dim sStreamData As String = Mid(System.Text.Encoding.UTF8.GetString(bytes), 2)
             PrintLine(FileNumber, sStreamData)
             FileClose(FileNumber)
             MsgBox("To αρχείο αποθηκεύτηκε στήν διαδρομή: " & vbCr & Replace(mainForm.CommonDialog1Save.FileName, ".txt", ".xml", 1, -1, CompareMethod.Text), MsgBoxStyle.Information, "Επιτυχημένη ενέργεια")
@@ -704,8 +702,8 @@ errorproc:
                 Select Case sTransferType
                     Case "20", "21", "22", "04"
 
-                        i = InStr(1, InputFile, Chr(9))
-                        j = InStr(i + 1, InputFile, Chr(9))
+                        i = InStr(1, InputFile, vbTab)
+                        j = InStr(i + 1, InputFile, vbTab)
 
                         'ελέγχει αν το αρχείο είναι όντως της ίδιας κατηγορίας
                         If sTransferType = "20" Or sTransferType = "22" Then
@@ -735,8 +733,8 @@ errorproc:
                             If sTransferType = "21" Then
                                 ' Ελέγχει αν το αρχείο είναι του τύπου που επιλέχθηκε
                                 ' και το πλήθος των εγγραφών.
-                                k = InStr(j + 1, InputFile, Chr(9)) ' Θέση 3ου tab
-                                l = InStr(k + 1, InputFile, Chr(9)) ' Θέση 4ου tab
+                                k = InStr(j + 1, InputFile, vbTab) ' Θέση 3ου tab
+                                l = InStr(k + 1, InputFile, vbTab) ' Θέση 4ου tab
 
                                 ' έλεγχος αρχείου
                                 If sTransferType <> Mid(InputFile, (k + 1), 2) Then
@@ -779,7 +777,7 @@ errorproc:
                                     Exit Sub
                                 End If
                             Else
-                                k = InStr(j + 1, InputFile, Chr(9))
+                                k = InStr(j + 1, InputFile, vbTab)
                                 fExists = LTrim(RTrim(Mid(InputFile, (k + 1), 4)))
                                 If Not IsNumeric(fExists) Then
                                     HideAllControls()
@@ -833,8 +831,8 @@ errorproc:
                             InputFile = InputFile.Replace(Mid(InputFile, 1, 15), IBANUtils.GetIbanAccount(IBANUtils.CountryMode.GR, IBANUtils.BankMode.GalroTor, Mid(InputFile, 1, 15)))
                         End If
 
-                        i = InStr(1, InputFile, Chr(9))
-                        j = InStr(i + 1, InputFile, Chr(9))
+                        i = InStr(1, InputFile, vbTab)
+                        j = InStr(i + 1, InputFile, vbTab)
                         'ελέγχει αν το αρχείο είναι όντως της ίδιας κατηγορίας
                         If sTransferType <> Mid(InputFile, (i + 1), 2) Then
                             HideAllControls()
@@ -870,7 +868,7 @@ errorproc:
                         End If
                         mainForm.Total.Text = fExists
                         ' Η πρώτη γραμμή του αρχείου
-                        Header = mainForm.CreditAccount.Text & Chr(9) & sTransferType & Chr(9) & mainForm.Total.Text
+                        Header = mainForm.CreditAccount.Text & vbTab & sTransferType & vbTab & mainForm.Total.Text
                 End Select
                 bfirst = False
             Else
@@ -883,11 +881,11 @@ errorproc:
                         ' reason, tab, beneficiary reason, tab, message. i, j, k and l are the
                         ' four tab positions. Example: with a 27-character IBAN and amount
                         ' "150,00", i = 28, j = 35, and the amount is Mid(29, 6).
-                        i = InStr(1, InputFile, Chr(9))
-                        j = InStr(i + 1, InputFile, Chr(9))
+                        i = InStr(1, InputFile, vbTab)
+                        j = InStr(i + 1, InputFile, vbTab)
 
-                        k = InStr(j + 1, InputFile, Chr(9))
-                        l = InStr(k + 1, InputFile, Chr(9))
+                        k = InStr(j + 1, InputFile, vbTab)
+                        l = InStr(k + 1, InputFile, vbTab)
                         ' Without a fourth tab the message field is absent, and l is set just past
                         ' the end of the line so the beneficiary reason runs to the end.
                         If l = 0 Then l = Len(InputFile) + 1
@@ -947,7 +945,7 @@ errorproc:
                         End If
 
                         ' Δημιουργία της γραμμής: λογαριασμός και ποσό
-                        dcammount = Mid(InputFile, 1, 27) & Chr(9) _
+                        dcammount = Mid(InputFile, 1, 27) & vbTab _
             & Space(11 - Len(Formatnum(Trim(Mid(InputFile, (i + 1), (j - i) - 1))))) & _
             Formatnum(Mid(InputFile, (i + 1), (j - i) - 1))
 
@@ -1031,9 +1029,9 @@ errorproc:
 
                         ' Μεταφορά σε ημερομηνία που ορίζει ο χρήστης
 
-                        i = InStr(1, InputFile, Chr(9))
-                        j = InStr(i + 1, InputFile, Chr(9))
-                        k = InStr(j + 1, InputFile, Chr(9))
+                        i = InStr(1, InputFile, vbTab)
+                        j = InStr(i + 1, InputFile, vbTab)
+                        k = InStr(j + 1, InputFile, vbTab)
 
                         'ελέγχει αν δόθηκε iban ή local στον πιστούμενο λογαριασμό και τον μετατρέπει αν δεν είναι
                         If InStr(Mid(InputFile, 1, 15), "GR") = 0 Then
@@ -1129,7 +1127,7 @@ errorproc:
                             Exit Sub
                         End If
                     Case "20" ' ΦΠΑ
-                        i = InStr(1, InputFile, Chr(9))
+                        i = InStr(1, InputFile, vbTab)
                         ' Setting j = i + 12 makes (j - i) - 1 equal 11. That matches the fixed
                         ' 11-character amount read after the tab.
                         j = i + 12
@@ -1158,8 +1156,8 @@ errorproc:
 
                     Case "21" ' IKA
                         'Ελέγχει το ΑΦΜ, το ποσό και τον ΑΜΕ
-                        i = InStr(1, InputFile, Chr(9))
-                        j = InStr(i + 1, InputFile, Chr(9))
+                        i = InStr(1, InputFile, vbTab)
+                        j = InStr(i + 1, InputFile, vbTab)
                         If CheckAFM(Mid(InputFile, 1, 9)) = False Then ' έλεγχος ΑΦΜ
                             errorlines = errorlines & CStr(counter) & ","
                             GoTo next_record
@@ -1192,7 +1190,7 @@ errorproc:
 
                     Case "22" ' OAEE
                         'Ελέγχει τον κωδικό πληρωμής και το ποσό σε σχέση με τον τύπο πληρωμής
-                        i = InStr(1, InputFile, Chr(9))
+                        i = InStr(1, InputFile, vbTab)
                         ' Setting j = i + 12 makes the amount passed to Formatnum 11 characters,
                         ' the same width as the checked amount.
                         j = i + 12
@@ -1427,13 +1425,13 @@ LABELERROR:
         Dim transferDate As String = Format(mainForm.TransferDate.Value, "dd/MM/yyyy")
         Select Case sTransferType
             Case "04"
-                Return mainForm.CreditAccount.Text & Chr(9) & transferDate & Chr(9) & count
+                Return mainForm.CreditAccount.Text & vbTab & transferDate & vbTab & count
             Case "20", "22"
-                Return mainForm.CreditAccount.Text & Chr(9) & transferDate & Chr(9) & sTransferType & Chr(9) & count
+                Return mainForm.CreditAccount.Text & vbTab & transferDate & vbTab & sTransferType & vbTab & count
             Case "21"
-                Return mainForm.CreditAccount.Text & Chr(9) & transferDate & Chr(9) & resolve("month", LTrim(RTrim(mainForm.cmbperiod.Text))) & LTrim(RTrim(mainForm.cmbyear.Text)) & Chr(9) & sTransferType & Chr(9) & count
+                Return mainForm.CreditAccount.Text & vbTab & transferDate & vbTab & resolve("month", LTrim(RTrim(mainForm.cmbperiod.Text))) & LTrim(RTrim(mainForm.cmbyear.Text)) & vbTab & sTransferType & vbTab & count
             Case Else
-                Return mainForm.CreditAccount.Text & Chr(9) & sTransferType & Chr(9) & count
+                Return mainForm.CreditAccount.Text & vbTab & sTransferType & vbTab & count
         End Select
     End Function
 
@@ -1508,7 +1506,7 @@ Label1:
             If anamesi > groupnum Then
                 For whateverposition = 0 To anamesi Step groupnum
 
-                    resto = resto & Mid(SelectedFileName, whateverposition + 1, (loop01)) & Chr(10)
+                    resto = resto & Mid(SelectedFileName, whateverposition + 1, (loop01)) & vbLf
                 Next
                 ShowFileName = resto
 
@@ -1752,7 +1750,7 @@ errorproc:
 
         'αθροίζει το ποσό
         For j = 0 To mainForm.Amounts.Items.Count - 1
-            If Not (IsDBNull(mainForm.Amounts.Items.Count)) And (Not LTrim(RTrim(GetItemString(mainForm.Amounts, CType(j, Integer)))) = "") Then
+            If Not (IsDBNull(mainForm.Amounts.Items.Count)) And (Not LTrim(RTrim(GetItemString(mainForm.Amounts, j))) = "") Then
                 ' CDbl uses the current culture, so amounts stored with a decimal comma need a
                 ' culture that reads the comma as the decimal separator.
                 Total = Total + CDbl(mainForm.Amounts.Items(j))
@@ -2185,7 +2183,7 @@ errorproc:
         ' stops at the first invalid row.
         c5 = 1
         For i = 0 To mainForm.AccountsFile.Items.Count - 1
-            If Not (IsDBNull(mainForm.AccountsFile.Items.Count)) And (Not LTrim(RTrim(GetItemString(mainForm.AccountsFile, CType(i, Integer)))) = "") Then
+            If Not (IsDBNull(mainForm.AccountsFile.Items.Count)) And (Not LTrim(RTrim(GetItemString(mainForm.AccountsFile, i))) = "") Then
 
                 s9 = LTrim(RTrim(mainForm.AccountsFile.Items(i)))
 
@@ -2194,9 +2192,9 @@ errorproc:
                 Select Case sTransferType
 
                     Case "00", "01", "02", "03", "04"
-                        i6 = InStr(1, s9, Chr(9))
-                        j7 = InStr(i6 + 1, s9, Chr(9))
-                        k6 = InStr(j7 + 1, s9, Chr(9))
+                        i6 = InStr(1, s9, vbTab)
+                        j7 = InStr(i6 + 1, s9, vbTab)
+                        k6 = InStr(j7 + 1, s9, vbTab)
 
                         ' Έλεγχος χρεούμενου και πιστούμενου
                         tempresult = CheckAccountFromAndTo(mainForm.CreditAccount.Text, Mid(s9, 1, 27), 0)
@@ -2236,7 +2234,7 @@ errorproc:
                         End If
 
                     Case "20" 'ΦΠΑ
-                        i6 = InStr(1, s9, Chr(9))
+                        i6 = InStr(1, s9, vbTab)
                         j7 = i6 + 12
 
                         If Not CheckAccount(mainForm.CreditAccount.Text, "Credit", sTransferType) Then
@@ -2263,8 +2261,8 @@ errorproc:
                         End If
 
                     Case "21" ' ΙΚΑ
-                        i6 = InStr(1, s9, Chr(9))
-                        j7 = InStr(i6 + 1, s9, Chr(9))
+                        i6 = InStr(1, s9, vbTab)
+                        j7 = InStr(i6 + 1, s9, vbTab)
 
                         If Not CheckAccount(mainForm.CreditAccount.Text, "Credit", sTransferType) Then
                             MsgBox("Ο χρεούμενος λογαριασμός δεν είναι αποδεκτός", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
@@ -2309,7 +2307,7 @@ errorproc:
                         End If
                     Case "22" ' OAEE
                         'Ελέγχει τον κωδικό πληρωμής
-                        i6 = InStr(1, s9, Chr(9))
+                        i6 = InStr(1, s9, vbTab)
                         j7 = i6 + 12
                         If Not CheckAccount(mainForm.CreditAccount.Text, "Credit", sTransferType) Then
                             MsgBox("Ο χρεούμενος λογαριασμός δεν είναι αποδεκτός", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
@@ -2446,7 +2444,6 @@ errorproc:
             Dim Region As String
             Dim iCode As Integer
             Dim cISOCountryCodeIban As String
-            Dim IBAN As String
             Dim CheckSum As String
 
             If (CountryISOConvertionTable Is Nothing) Then
@@ -2457,9 +2454,6 @@ errorproc:
                 Return String.Empty
             End If
 
-            IBAN = ""
-            cISOCountryCodeIban = "00"
-
             iCode = Convert.ToInt32(bankMode)
             Region = iCode.ToString("000")
             cISOCountryCodeIban = GetCountryCode(countryMode.ToString())
@@ -2468,12 +2462,7 @@ errorproc:
             ' characters moved to the end. Example: local "123456789012345" gives "014" & "0" &
             ' "123" & "0" & "123456789012345" & "1627" & "00", which is 29 digits. "1627" is "GR"
             ' with G=16 and R=27, and "00" stands in for the check digits being computed.
-            Dim BBAN1 As String = Convert.ToString(Convert.ToString(Region & Convert.ToString("0") & localAccount.Substring(0, 3) & "0") & localAccount) & cISOCountryCodeIban & "00"
-
-            Dim BBAN9s As String = BBAN1.Substring(0, 9)
-            Dim Num As String = ""
-            Dim BBAN91 As String = BBAN1
-            Dim concatBBAN9 As String = ""
+            Dim BBAN91 As String = Region & "0" & localAccount.Substring(0, 3) & "0" & localAccount & cISOCountryCodeIban & "00"
 
             ' The number is too long for any integer type, so it is reduced in pieces. Nine digits
             ' always fit in Integer (at most 999,999,999). Their remainder mod 97 has one or two
@@ -2481,9 +2470,7 @@ errorproc:
             ' digits, and the loop stops at 8 digits or fewer.
             Do
                 iCode = Integer.Parse(BBAN91.Substring(0, 9)) Mod 97
-                Num = iCode.ToString()
-                concatBBAN9 = BBAN91.Substring(9)
-                BBAN91 = Num & concatBBAN9
+                BBAN91 = iCode.ToString() & BBAN91.Substring(9)
             Loop While BBAN91.Length > 8
 
             ' The check digits are 98 minus the remainder, so they run from 01 to 98. The "00"
@@ -2497,9 +2484,7 @@ errorproc:
             ' 27 characters. The local number therefore starts at position 13, so local position p
             ' becomes IBAN position p + 12. readfile and CheckAccount add 12 to their positions
             ' for this reason.
-            IBAN = Convert.ToString(countryMode.ToString() + CheckSum + Region) & "0" & localAccount.Substring(0, 3) & "0" & localAccount
-
-            Return IBAN
+            Return countryMode.ToString() & CheckSum & Region & "0" & localAccount.Substring(0, 3) & "0" & localAccount
 
         End Function
 
@@ -2508,15 +2493,14 @@ errorproc:
         ''' check digits, length 27, bank code, then mod 97. IbanAccount must not be Nothing, since
         ''' StartsWith is called on it directly.
         ''' </summary>
-        Public Shared Function CheckIbanAccount(ByVal countryMode__1 As CountryMode, ByVal bankMode As BankMode, ByVal IbanAccount As String) As Boolean
+        Public Shared Function CheckIbanAccount(ByVal country As CountryMode, ByVal bankMode As BankMode, ByVal IbanAccount As String) As Boolean
             If (CountryISOConvertionTable Is Nothing) Then
                 Initialize()
             End If
             Dim iCode As Integer
-            Dim blnCheckOk As Boolean = False
             Dim cISOCountryCode As Integer = 0
 
-            If Not IbanAccount.StartsWith(countryMode__1.ToString()) Then
+            If Not IbanAccount.StartsWith(country.ToString()) Then
                 Return False
             End If
 
@@ -2524,9 +2508,9 @@ errorproc:
                 Return False
             End If
 
-            If countryMode__1 = CountryMode.GR And IbanAccount.Length <> 27 Then
+            If country = CountryMode.GR And IbanAccount.Length <> 27 Then
                 Return False
-            ElseIf countryMode__1 <> CountryMode.GR And IbanAccount.Length <> 35 Then
+            ElseIf country <> CountryMode.GR And IbanAccount.Length <> 35 Then
                 Return False
             End If
 
@@ -2541,25 +2525,17 @@ errorproc:
             ' The first four characters move to the end and letters become digits. "GRcc" followed
             ' by 23 digits becomes those 23 digits, then "1627", then "cc", which is 29 digits in
             ' all.
-            Dim BBAN As String = IbanAccount.Substring(4) + GetCountryCode(IbanAccount.Substring(0, 2)) + IbanAccount.Substring(2, 2)
-            Dim BBAN9s As String = BBAN.Substring(0, 9)
-            Dim Num As String = ""
-            Dim BBAN9 As String = BBAN
-            Dim concatBBAN9 As String = ""
+            Dim BBAN9 As String = IbanAccount.Substring(4) + GetCountryCode(IbanAccount.Substring(0, 2)) + IbanAccount.Substring(2, 2)
 
             ' The loop runs while more than nine digits remain, so the final Integer.Parse below
             ' never sees more than nine.
             Do
                 iCode = Integer.Parse(BBAN9.Substring(0, 9)) Mod 97
-                Num = iCode.ToString()
-                concatBBAN9 = BBAN9.Substring(9)
-                BBAN9 = Num & concatBBAN9
+                BBAN9 = iCode.ToString() & BBAN9.Substring(9)
             Loop While BBAN9.Length > 9
 
             ' The account is valid only when the full number leaves remainder 1 mod 97.
-            blnCheckOk = (Integer.Parse(BBAN9) Mod 97 = 1)
-
-            Return blnCheckOk
+            Return Integer.Parse(BBAN9) Mod 97 = 1
         End Function
 
         ''' <summary>

@@ -5,11 +5,11 @@ Module ReadOtherFiles
     Public Function ReadFTPfiles()
         On Error GoTo ErrLine
 
-        Dim asfalistikos As String
+        Dim fileTransferType As String
         Dim ammount As String
         Dim analipsi As String
         Dim sDescription As String
-        Dim loipoi_xreoseis As Object
+        Dim reasonCheck As Object
         Dim reason As Object
         Dim FileNumber As Object
         Dim Proeleuseis As String
@@ -19,7 +19,7 @@ Module ReadOtherFiles
         Dim xreousi As String
         Dim data_pliromis As String
         Dim batch_exoflisi As String
-        Dim katastima As String
+        Dim currency As String
         Dim accountsCheck As Object
         Dim amountCheck As Object
         Dim Temp As Object
@@ -29,7 +29,7 @@ Module ReadOtherFiles
         Dim totalRecords As Short      'The total number of records in a file
         Dim finalRecords As Short      'The records (counter - maxRecords) that could not be loaded. Must be Zero
         Dim maxRecords As Short        'The valid records so far for a file
-        Dim diairetiko As String
+        Dim codePageFlag As String
 
         Dim myInputBuffer() As Object
 
@@ -100,15 +100,15 @@ Module ReadOtherFiles
                 analipsi = Mid(lNextOrder, 21, 20)
 
                 'Check the code page flag
-                diairetiko = Mid(lNextOrder, 42, 1)
+                codePageFlag = Mid(lNextOrder, 42, 1)
 
-                If (diairetiko = "1") Then
+                If (codePageFlag = "1") Then
                     analipsi = Translate(analipsi, cp437to928())
                 End If
 
                 'Check Currency
-                katastima = Mid(lNextOrder, 43, 3)
-                If (katastima <> "EUR") Then
+                currency = Mid(lNextOrder, 43, 3)
+                If (currency <> "EUR") Then
                     HideAllControls()
                     MsgBox("To αρχείο δεν είναι της σωστής μορφής", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
@@ -119,10 +119,10 @@ Module ReadOtherFiles
                 End If
 
                 'Get the Transfer Type    
-                asfalistikos = Mid(lNextOrder, 46, 3)
-                If asfalistikos = "   " Or Val(asfalistikos) = 0 Then asfalistikos = "199"
+                fileTransferType = Mid(lNextOrder, 46, 3)
+                If fileTransferType = "   " Or Val(fileTransferType) = 0 Then fileTransferType = "199"
 
-                If asfalistikos <> FTPsTransferType Then
+                If fileTransferType <> FTPsTransferType Then
                     HideAllControls()
                     MsgBox("To αρχείο δεν είναι της σωστής μορφής", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
@@ -134,10 +134,10 @@ Module ReadOtherFiles
 
                 Else
 
-                    loipoi_xreoseis = checkReason(analipsi, 0)
-                    If loipoi_xreoseis <> "OK" Then
+                    reasonCheck = checkReason(analipsi, 0)
+                    If reasonCheck <> "OK" Then
                         HideAllControls()
-                        MsgBox(loipoi_xreoseis, MsgBoxStyle.Critical, "Σφάλμα χρήστη")
+                        MsgBox(reasonCheck, MsgBoxStyle.Critical, "Σφάλμα χρήστη")
                         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
                         FileClose(FileNumber)
                         FTPsTransferType = ""
@@ -227,7 +227,7 @@ Module ReadOtherFiles
 
 
                         'Translate the description from cp437 to cp928
-                        If diairetiko = "1" Then
+                        If codePageFlag = "1" Then
                             sDescription = Translate(sDescription, cp437to928())
                         End If
 
@@ -263,14 +263,14 @@ Module ReadOtherFiles
                                 End If
 
                                 'Formating the additional account 
-                                AmountAccount = exoflisi & Chr(9) & Space(11 - Len(Formatnum(ammount))) & Formatnum(ammount)
+                                AmountAccount = exoflisi & vbTab & Space(11 - Len(Formatnum(ammount))) & Formatnum(ammount)
 
                                 'Add to description the Firm's name (supplier name) 
                                 If Not IsDBNull(analipsi) AndAlso LTrim(RTrim(analipsi)) <> "" Then
-                                    AmountAccount = AmountAccount & Chr(9) & LTrim(RTrim(analipsi)) & _
+                                    AmountAccount = AmountAccount & vbTab & LTrim(RTrim(analipsi)) & _
                                                              Space(20 - Len(LTrim(RTrim(analipsi))))
                                 Else
-                                    AmountAccount = AmountAccount & Space(20) & Chr(9)
+                                    AmountAccount = AmountAccount & Space(20) & vbTab
                                 End If
 
                                 'Validating the description of every record again
@@ -283,12 +283,12 @@ Module ReadOtherFiles
 
                                 'Next add to description (the last 38-57)  
                                 If Not IsDBNull(sDescription) And LTrim(RTrim(sDescription)) <> "" Then
-                                    AmountAccount = AmountAccount & Chr(9) & LTrim(RTrim(sDescription)) & _
+                                    AmountAccount = AmountAccount & vbTab & LTrim(RTrim(sDescription)) & _
                                              Space(20 - Len(LTrim(RTrim(sDescription))))
                                 Else
-                                    AmountAccount = AmountAccount & Space(20) & Chr(9)
+                                    AmountAccount = AmountAccount & Space(20) & vbTab
                                 End If
-                                If maxRecords = 1000 Then
+                                If maxRecords = limit Then
                                     HideAllControls()
                                     MsgBox("Δεν μπορείτε να εισάγετε πάνω από " & maxRecords & " εγγραφές!", MsgBoxStyle.Critical, "Σφάλμα χρήστη!")
                                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
@@ -326,18 +326,18 @@ Module ReadOtherFiles
                                 End If
 
                                 'Formating the additional account 
-                                AmountAccount = exoflisi & Chr(9) & Space(11 - Len(Formatnum(ammount))) & Formatnum(ammount)
+                                AmountAccount = exoflisi & vbTab & Space(11 - Len(Formatnum(ammount))) & Formatnum(ammount)
 
                                 'Add to description the Firm's name (supplier name) 
                                 If Not IsDBNull(analipsi) AndAlso LTrim(RTrim(analipsi)) <> "" Then
-                                    AmountAccount = AmountAccount & Chr(9) & LTrim(RTrim(analipsi)) & _
+                                    AmountAccount = AmountAccount & vbTab & LTrim(RTrim(analipsi)) & _
                                                              Space(20 - Len(LTrim(RTrim(analipsi))))
                                 Else
-                                    AmountAccount = AmountAccount & Space(20) & Chr(9)
+                                    AmountAccount = AmountAccount & Space(20) & vbTab
                                 End If
 
 
-                                If maxRecords = 1000 Then
+                                If maxRecords = limit Then
                                     HideAllControls()
                                     MsgBox("Δεν μπορείτε να εισάγετε πάνω από " & maxRecords & " εγγραφές!", MsgBoxStyle.Critical, "Σφάλμα χρήστη!")
                                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
@@ -473,7 +473,7 @@ ErrLine:
         Dim ammount As String
         Dim analipsi As String
         Dim sDescription As String
-        Dim loipoi_xreoseis As Object
+        Dim reasonCheck As Object
         Dim FileNumber As Object
         Dim Proeleuseis As String
         Dim exoflisi As String
@@ -692,20 +692,20 @@ ErrLine:
 
                                 End If
 
-                                AmountAccount = exoflisi & Chr(9) & Space(11 - Len(Formatnum(ammount))) & Formatnum(ammount)
+                                AmountAccount = exoflisi & vbTab & Space(11 - Len(Formatnum(ammount))) & Formatnum(ammount)
 
                                 'Add to description the Firm's name (supplier name) 
                                 If Not IsDBNull(analipsi) AndAlso LTrim(RTrim(analipsi)) <> "" Then
-                                    AmountAccount = AmountAccount & Chr(9) & LTrim(RTrim(analipsi)) & _
+                                    AmountAccount = AmountAccount & vbTab & LTrim(RTrim(analipsi)) & _
                                                              Space(20 - Len(LTrim(RTrim(analipsi))))
                                 Else
-                                    AmountAccount = AmountAccount & Space(20) & Chr(9)
+                                    AmountAccount = AmountAccount & Space(20) & vbTab
                                 End If
 
                                 'Validating the description of every record again
-                                loipoi_xreoseis = checkReason(sDescription, 0)
+                                reasonCheck = checkReason(sDescription, 0)
 
-                                If loipoi_xreoseis <> "OK" Then
+                                If reasonCheck <> "OK" Then
                                     Temp = Temp & CStr(counter) & ","
                                     GoTo NextRecord
                                 End If
@@ -713,15 +713,15 @@ ErrLine:
                                 'Next add to description (the last 38-57)
                                 If sTransferType <> "04" Then
                                     If Not IsDBNull(sDescription) And LTrim(RTrim(sDescription)) <> "" Then
-                                        AmountAccount = AmountAccount & Chr(9) & LTrim(RTrim(sDescription)) & _
+                                        AmountAccount = AmountAccount & vbTab & LTrim(RTrim(sDescription)) & _
                                                  Space(20 - Len(LTrim(RTrim(sDescription))))
                                     Else
-                                        AmountAccount = AmountAccount & Space(20) & Chr(9)
+                                        AmountAccount = AmountAccount & Space(20) & vbTab
                                     End If
                                 End If
 
 
-                                If maxRecords = 1000 Then
+                                If maxRecords = limit Then
                                     HideAllControls()
                                     MsgBox("Δεν μπορείτε να εισάγετε πάνω από " & maxRecords & " εγγραφές!", MsgBoxStyle.Critical, "Σφάλμα χρήστη!")
                                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
@@ -952,7 +952,6 @@ ErrLine:
 
     Public Function Convert437To928(ByVal aMsg As String) As String
         Dim letters(20) As Object
-        Dim outstr As String
         Dim outbuffer As String
         Dim pos As Short
 

@@ -267,10 +267,10 @@ Partial Friend Class ShowFile
 
         End Select
 
-        ' The limit is tested after all field checks, so a valid line is still refused once 1000
+        ' The limit is tested after all field checks, so a valid line is still refused once limit
         ' lines have been added. counter rises only after a successful add.
-        If counter = 1000 Then
-            MsgBox("Δεν μπορείτε να εισάγετε πάνω από " & CStr(1000) & " εγγραφές!", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Σφάλμα χρήστη!")
+        If counter = limit Then
+            MsgBox("Δεν μπορείτε να εισάγετε πάνω από " & limit & " εγγραφές!", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Σφάλμα χρήστη!")
             Exit Sub
         End If
 

@@ -13,7 +13,7 @@ Partial Friend Class ShowFile
 		
 		' Space raises an error for a negative count, so a formatted amount over 11 characters, a
 		' reason over 20 or a remittance over 140 ends up here with a general error message.
-		On Error GoTo ChangeError_Renamed
+		On Error GoTo ChangeError
 		
 		Dim Line As Integer
 		Dim Text As String
@@ -33,7 +33,7 @@ Partial Friend Class ShowFile
 			Case "00", "01", "02", "03", "04"
 				'       DEI, OTE (Simple one way transfer )
 				'       .... ( Multiple one way transfer
-				OK = CheckAccountFromAndTo(CreditAccount.Text, DebitAccount.Text, CShort(0))
+				OK = CheckAccountFromAndTo(CreditAccount.Text, DebitAccount.Text, 0)
 				If OK <> "OK" Then
 					MsgBox(OK, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Σφάλμα χρήστη")
 					Exit Sub
@@ -55,7 +55,7 @@ Partial Friend Class ShowFile
 					MsgBox("Ο πιστούμενος λογαριασμός δεν είναι αποδεκτός", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Σφάλμα χρήστη")
 					Exit Sub
 				End If
-				AmountCheck = checkammount(CreditAccount.Text, Amount.Text, CShort(0))
+				AmountCheck = checkammount(CreditAccount.Text, Amount.Text, 0)
 				If AmountCheck <> "OK" Then
 					MsgBox(AmountCheck, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Σφάλμα χρήστη")
 					Exit Sub
@@ -65,14 +65,14 @@ Partial Friend Class ShowFile
 				' the box show the same text.
 				Amount.Text = Formatnum(Amount.Text)
 				Amount.Refresh()
-				ReasonCheck = checkReason(ReasonFrom.Text, CShort(0))
+				ReasonCheck = checkReason(ReasonFrom.Text, 0)
 				If ReasonCheck <> "OK" Then
 					MsgBox(ReasonCheck, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Σφάλμα χρήστη")
 					Exit Sub
 				End If
 				' The amount is right-aligned in an 11-character field: a formatted amount of 8
 				' characters gets 3 leading spaces.
-				Text = DebitAccount.Text & vbTab & Space(11 - Len((Formatnum(Amount.Text)))) & Formatnum(Amount.Text)
+				Text = DebitAccount.Text & vbTab & Space(11 - Len(Formatnum(Amount.Text))) & Formatnum(Amount.Text)
 				' Type 04 lines carry no second reason: account, amount, a 20-character reason,
 				' then a 140-character remittance field.
 				If sTransferType = "04" Then
@@ -95,7 +95,7 @@ Partial Friend Class ShowFile
 					End If 
 					' ReasonTo is checked only after ReasonFrom was appended, but Text reaches the
 					' lists only after all checks pass, so an exit here leaves the line unchanged.
-					ReasonCheck = checkReason(ReasonTo.Text, CShort(0))
+					ReasonCheck = checkReason(ReasonTo.Text, 0)
 					If ReasonCheck <> "OK" Then
 						MsgBox(ReasonCheck, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Σφάλμα χρήστη")
 						Exit Sub
@@ -122,7 +122,7 @@ Partial Friend Class ShowFile
 					MsgBox("Το Α.Φ.Μ. είναι λανθασμένο!", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Σφάλμα χρήστη")
 					Exit Sub
 				End If
-				Check = checkammount(CreditAccount.Text, Amount.Text, CShort(0))
+				Check = checkammount(CreditAccount.Text, Amount.Text, 0)
 				If Check <> "OK" Then
 					MsgBox(Check, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Σφάλμα χρήστη")
 					Exit Sub
@@ -130,7 +130,7 @@ Partial Friend Class ShowFile
 				
 				Amount.Text = Formatnum(Amount.Text)
 				Amount.Refresh()
-				Text = DebitAccount.Text & vbTab & Space(11 - Len((Formatnum(Amount.Text)))) & Formatnum(Amount.Text)
+				Text = DebitAccount.Text & vbTab & Space(11 - Len(Formatnum(Amount.Text))) & Formatnum(Amount.Text)
 			Case "21"
 				'        IKA 2 (Τμήμα Προεισπραχδόμενης Εισφοράς ΙΚΑ ΟΑΕΕ)
 				If validateCheckDigit(CreditAccount.Text, "014") = False Then
@@ -141,7 +141,7 @@ Partial Friend Class ShowFile
 					MsgBox("Το Α.Φ.Μ. είναι λανθασμένο!", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Σφάλμα χρήστη")
 					Exit Sub
 				End If
-				Check = checkammount(CreditAccount.Text, Amount.Text, CShort(0))
+				Check = checkammount(CreditAccount.Text, Amount.Text, 0)
 				If Check <> "OK" Then
 					MsgBox(Check, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Σφάλμα χρήστη")
 					Exit Sub
@@ -174,7 +174,7 @@ Partial Friend Class ShowFile
 				PeriodYear = Period & Year
 				' Type 21 lines trim the account and append ReasonFrom unpadded, after it passed
 				' checkAME.
-				Text = LTrim(RTrim(DebitAccount.Text)) & vbTab & Space(11 - Len((Formatnum(Amount.Text)))) & Formatnum(Amount.Text) & vbTab & ReasonFrom.Text
+				Text = LTrim(RTrim(DebitAccount.Text)) & vbTab & Space(11 - Len(Formatnum(Amount.Text))) & Formatnum(Amount.Text) & vbTab & ReasonFrom.Text
 			Case "22"
 				'           OAEE      (Test )
 				If validateCheckDigit(CreditAccount.Text, "014") = False Then
@@ -185,7 +185,7 @@ Partial Friend Class ShowFile
 					MsgBox("Ο Κωδικός εντολής πληρωμής OAEE είναι λανθασμένος", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Σφάλμα χρήστη")
 					Exit Sub
 				End If
-				Check = checkammount(CreditAccount.Text, Amount.Text, CShort(0))
+				Check = checkammount(CreditAccount.Text, Amount.Text, 0)
 				If Check <> "OK" Then
 					MsgBox(Check, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Σφάλμα χρήστη")
 					Exit Sub
@@ -193,13 +193,13 @@ Partial Friend Class ShowFile
 				
 				Amount.Text = Formatnum(Amount.Text)
 				Amount.Refresh()
-				Text = DebitAccount.Text & vbTab & Space(11 - Len((Formatnum(Amount.Text)))) & Formatnum(Amount.Text)
+				Text = DebitAccount.Text & vbTab & Space(11 - Len(Formatnum(Amount.Text))) & Formatnum(Amount.Text)
 		End Select 
 		
-		' At 1000 records even an edit of an existing line is refused, and nothing has been
+		' At limit records even an edit of an existing line is refused, and nothing has been
 		' written to the lists yet.
-		If counter = 1000 Then
-			MsgBox("Δεν μπορείτε να εισάγετε πάνω από " & 1000 & " εγγραφές!", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Σφάλμα χρήστη!")
+		If counter = limit Then
+			MsgBox("Δεν μπορείτε να εισάγετε πάνω από " & limit & " εγγραφές!", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Σφάλμα χρήστη!")
 			Exit Sub
 		End If
 		' AccountsFile and Amounts are parallel lists sharing one index, so both must be written
@@ -221,7 +221,7 @@ Partial Friend Class ShowFile
 		Exit Sub
 		
 		
-ChangeError_Renamed: 
+ChangeError: 
 		MsgBox(Err.Number & ":" & Err.Description, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Γενικό Σφάλμα!")
 		Exit Sub
 	End Sub

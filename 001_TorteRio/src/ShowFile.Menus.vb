@@ -84,12 +84,12 @@ Partial Friend Class ShowFile
             For current_position = 0 To (AccountsFile.Items.Count - 1)
                 ' Blank items are skipped. The heading prints just before the first non-blank
                 ' item, so a list with no non-blank items prints no heading.
-                If ((Not (IsDBNull(AccountsFile.Items.Count))) And (Not (LTrim(RTrim(GetItemString((Me.AccountsFile), current_position))) = ""))) Then
+                If ((Not (IsDBNull(AccountsFile.Items.Count))) And (Not (LTrim(RTrim(GetItemString(Me.AccountsFile, current_position))) = ""))) Then
                     If Print_OK Then
 
                         ' The heading block counts as 10 lines toward the page break.
                         CountLines = CountLines + 10
-                        oPrinter.Print(Chr(10))
+                        oPrinter.Print(vbLf)
 
                         If FileSaved = True Then
                             LengthOfMessage = VB.Len("Αρχείο: " & SelectedFileName)
@@ -98,7 +98,7 @@ Partial Friend Class ShowFile
                                 ' A name longer than maxcols is split roughly in half at the
                                 ' middle of its length and printed on two lines, adding 2 to the
                                 ' line count.
-                                txt = "Αρχείο: " & VB.Mid(SelectedFileName, 1, CInt(LengthOfMessage / 2)) & Chr(10) & VB.Mid(SelectedFileName, CInt(LengthOfMessage / 2) + 1)
+                                txt = "Αρχείο: " & VB.Mid(SelectedFileName, 1, CInt(LengthOfMessage / 2)) & vbLf & VB.Mid(SelectedFileName, CInt(LengthOfMessage / 2) + 1)
                             Else
                                 txt = "Αρχείο: " & SelectedFileName
                             End If
@@ -132,19 +132,19 @@ Partial Friend Class ShowFile
                         ' "Αιτιολογία Καταθέτη", so the headings line up over the widened row
                         ' text. The TextBox1 copy only widens the tabs.
                         oPrinter.Print(VB.LSet("A/A", 10) & vbTab & VB.LSet("Από λογαριασμό", 35) & vbTab & _
-                                Replace(Replace(Replace((tittle.Text), vbTab, Space(10), 1, -1), "Ποσό", "Ποσό         ", 1, -1), "Αιτιολογία Καταθέτη", "Αιτιολογία Καταθέτη      ", 1, -1))
+                                Replace(Replace(Replace(tittle.Text, vbTab, Space(10), 1, -1), "Ποσό", "Ποσό         ", 1, -1), "Αιτιολογία Καταθέτη", "Αιτιολογία Καταθέτη      ", 1, -1))
                         TextBox1.Text = TextBox1.Text & VB.LSet("A/A", 10) & vbTab & VB.LSet("Από λογαριασμό", 35) & vbTab & _
-                                Replace((tittle.Text), vbTab, Space(10)) & vbCrLf
-                        oPrinter.Print(Chr(10))
+                                Replace(tittle.Text, vbTab, Space(10)) & vbCrLf
+                        oPrinter.Print(vbLf)
                         Print_OK = False
                         oPrinter.FontBold = False
                     End If
                     ' Row numbers are 1-based. Every row shows the same CreditAccount text in the
                     ' "from account" column.
                     oPrinter.Print(VB.LSet(CStr(current_position + 1), 10) & vbTab & VB.LSet(CreditAccount.Text, 35) & vbTab & _
-                                Replace(GetItemString((Me.AccountsFile), current_position), vbTab, Space(10), 1, -1) & vbCrLf)
+                                Replace(GetItemString(Me.AccountsFile, current_position), vbTab, Space(10), 1, -1) & vbCrLf)
                     TextBox1.Text = TextBox1.Text & VB.LSet(CStr(current_position + 1), 10) & vbTab & VB.LSet(CreditAccount.Text, 35) & vbTab & _
-                                Replace(GetItemString((Me.AccountsFile), current_position), vbTab, Space(10), 1, -1) & vbCrLf
+                                Replace(GetItemString(Me.AccountsFile, current_position), vbTab, Space(10), 1, -1) & vbCrLf
                     oPrinter.Print()
                 End If
 
@@ -162,7 +162,7 @@ Partial Friend Class ShowFile
                     oPrinter.Print("A/A" & vbTab & "Από λογαριασμό" & vbTab & tittle.Text)
                     TextBox1.Text = TextBox1.Text & VB.LSet("A/A", 10) & vbTab & VB.LSet("Από λογαριασμό", 29) & vbTab & tittle.Text & vbCrLf
                     oPrinter.FontBold = False
-                    oPrinter.Print(Chr(10))
+                    oPrinter.Print(vbLf)
                 Else
                     ' This runs for every list position, blank items included, so each position
                     ' adds 2 to the line count.
@@ -181,7 +181,7 @@ Partial Friend Class ShowFile
                 oPrinter.Print("Σελίδα " & CStr(oPrinter.Page))
                 TextBox1.Text = TextBox1.Text & "Σελίδα " & CStr(oPrinter.Page) & vbCrLf
                 oPrinter.NewPage()
-                oPrinter.Print(Chr(10))
+                oPrinter.Print(vbLf)
                 oPrinter.Print("Συνολικό ποσό: " & TotalAMount.Text)
                 TextBox1.Text = TextBox1.Text & "Συνολικό ποσό: " & TotalAMount.Text & vbCrLf
                 oPrinter.CurrentX = (oPrinter.ScaleWidth / 2) - (oPrinter.TextWidth(LastLine) / 2)
@@ -223,7 +223,7 @@ ErrHandler:
         If FileSaved = True Then
             Me.Close()
         Else
-            Dim myAlert As Short = CShort(MsgBox("1111!" & Chr(13) & "Πατήστε Yes για να βγείτε χωρίς να το σώσετε ή " & Chr(13) & "πατήστε No αν θέλετε να επιστρέψετε στην φόρμα ώστε να το αποθηκεύσετε πριν κάνετε έξοδο", MsgBoxStyle.YesNo Or MsgBoxStyle.Question Or MsgBoxStyle.ApplicationModal, "Επιβεβαίωση εξόδου"))
+            Dim myAlert As Short = CShort(MsgBox("1111!" & vbCr & "Πατήστε Yes για να βγείτε χωρίς να το σώσετε ή " & vbCr & "πατήστε No αν θέλετε να επιστρέψετε στην φόρμα ώστε να το αποθηκεύσετε πριν κάνετε έξοδο", MsgBoxStyle.YesNo Or MsgBoxStyle.Question Or MsgBoxStyle.ApplicationModal, "Επιβεβαίωση εξόδου"))
 
             If myAlert = MsgBoxResult.Yes Then
                 ' The answer stands, so the closing event does not ask again.
@@ -276,8 +276,6 @@ ErrHandler:
 		On Error GoTo ErrHandler
 
 
-		Dim MyFile(1000) As Object
-
 		' The counter and selected file are cleared before Initialize and handlestransfertype run.
 		counter = 0
 		SelectedFileName = ""
@@ -293,7 +291,6 @@ ErrHandler:
 		' Cancel starts from the incoming value, and the error handler writes that value back.
 		Dim Cancel As Boolean = eventArgs.Cancel
 		Dim myAlert As Short
-		Dim UnloadMode As System.Windows.Forms.CloseReason = eventArgs.CloseReason
 
 		On Error GoTo ErrHandler
 
