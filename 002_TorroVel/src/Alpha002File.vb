@@ -89,8 +89,6 @@ Public Class Alpha002File : Inherits File
 
 
         Dim outputFile As Byte() = Nothing
-        Dim currentOutputStringList As New List(Of String)
-        Dim currentOuputString As String = String.Empty
         ' Any other target type returns Nothing.
         Select Case TargetFileType
             Case FileType.AwardRecall

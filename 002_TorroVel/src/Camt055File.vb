@@ -106,8 +106,6 @@ Public Class Camt055File
     ''' with the schema. Every text value goes through XMLSanitize before it is concatenated.
     ''' </summary>
     Private Function GetCamt055() As Byte()
-        Dim newLine As String = String.Empty
-        Dim currencyLine As String = String.Empty
         Dim sb As New System.Text.StringBuilder
         sb.Append("<?xml version=""1.0"" encoding=""UTF-8""?>")
         sb.Append("<Document xsi:schemaLocation=""urn:iso:std:iso:20022:tech:xsd:camt.055.001.04"" xmlns=""urn:iso:std:iso:20022:tech:xsd:camt.055.001.04"" xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"">")

@@ -150,7 +150,6 @@ Public Class EVRIVIKOutputFile
     Private Function GetEVRIVIKOutput() As Byte()
 
         Dim lstTextData As New List(Of String)
-        Dim strRowData As String = String.Empty
 
         ' Rows are written in read order: the header, then each group followed by its own type 2
         ' records.

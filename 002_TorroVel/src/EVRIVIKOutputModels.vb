@@ -677,7 +677,6 @@ Partial Public Class EVRIVIKOutputIBANFile
     ''' </summary>
     Private Function GetEVRIVIKOutputIBAN() As Byte()
         Dim data As New List(Of String)
-        Dim line As String = String.Empty
 
         data.Add(Me.EVRIVIKOutputIBAN_00.Serialize())
 

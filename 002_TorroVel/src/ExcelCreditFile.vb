@@ -245,7 +245,7 @@ Public Class ExcelCreditFile
    .NumberOfTxons = Me.ExcelCredit_01.Count()
    ' The total comes from header cell D8 as read and is not recomputed from the rows. An empty D8
    ' gives 0, while NumberOfTxons counts the rows.
-   .SumAmount = CType(mExcelCredit_00.TotalAmount, Nullable(Of Double))
+   .SumAmount = mExcelCredit_00.TotalAmount
    .GrpHdrOrgId = "AMP" & Me.CPayID.ToString.PadLeft(6, "0"c)
   End With
 

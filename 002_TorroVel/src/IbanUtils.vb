@@ -88,25 +88,16 @@ Public Class IbanUtils
          Return String.Empty
       End If
 
-      Dim iban As String = String.Empty
-      Dim countryCode As String = "00"
       ' The bank code as three digits, for example AlphaBank 14 gives "014".
       Dim bankCode As String = CInt(bankMode).ToString("000")
-      countryCode = GetCountryCode(IbanUtils.CountryMode.GR.ToString())
+      Dim countryCode As String = GetCountryCode(IbanUtils.CountryMode.GR.ToString())
       ' The rearranged form for the check: the account part, then "GR" as digits ("1627"), then
       ' "00" in place of the check digits. It must contain only digits or Integer.Parse throws.
-      Dim temporalTextForCheckSumSum As String = bankCode + "0" + localAccount.Substring(0, 3) + "0" + localAccount + countryCode + "00"
-      Dim firstPart As String = temporalTextForCheckSumSum.Substring(0, 9)
-      Dim temp As String = String.Empty
-      Dim part As String = temporalTextForCheckSumSum
-      Dim temp2 As String = String.Empty
+      Dim part As String = bankCode + "0" + localAccount.Substring(0, 3) + "0" + localAccount + countryCode + "00"
       ' Computes mod 97 of a long number in pieces. The remainder of the first nine digits
       ' replaces them, and the loop repeats. Nine digits always fit in an Integer.
       While (True)
-         Dim x As Integer = Integer.Parse(part.Substring(0, 9)) Mod 97
-         temp = x.ToString()
-         temp2 = part.Substring(9)
-         part = temp & temp2
+         part = (Integer.Parse(part.Substring(0, 9)) Mod 97).ToString() & part.Substring(9)
          If part.Length <= 8 Then
             Exit While
          End If
@@ -115,12 +106,9 @@ Public Class IbanUtils
       ' The check digits are 98 minus the remainder, kept to two digits. For example, a
       ' remainder of 96 gives "02".
       Dim checkSum As Integer = 98 - (Integer.Parse(part) Mod 97)
-      Dim csString As String = checkSum.ToString("00")
 
       ' A 15-character local account gives the 27 characters CheckIbanAccount expects for GR.
-      iban = IbanUtils.CountryMode.GR.ToString() + csString + bankCode + "0" + localAccount.Substring(0, 3) + "0" + localAccount
-
-      Return iban
+      Return IbanUtils.CountryMode.GR.ToString() + checkSum.ToString("00") + bankCode + "0" + localAccount.Substring(0, 3) + "0" + localAccount
    End Function
 
 
@@ -134,7 +122,6 @@ Public Class IbanUtils
       End If
 
       Dim checkSum As Integer
-      Dim validationResult As Boolean = False
 
       If (Not IbanAccount.StartsWith(countryMode.ToString())) Then
          Return False
@@ -158,32 +145,19 @@ Public Class IbanUtils
 
       ' Moves the country letters (as digits) and the check digits behind the account part, so
       ' a correctly built IBAN leaves remainder 1.
-      Dim temporalTextForCheckSumSum As String = IbanAccount.Substring(4) + GetCountryCode(IbanAccount.Substring(0, 2)) + IbanAccount.Substring(2, 2)
+      Dim part As String = IbanAccount.Substring(4) + GetCountryCode(IbanAccount.Substring(0, 2)) + IbanAccount.Substring(2, 2)
       ' An account part with a letter or a space is no IBAN.
-      If temporalTextForCheckSumSum.Any(Function(c) c < "0"c OrElse c > "9"c) Then
+      If part.Any(Function(c) c < "0"c OrElse c > "9"c) Then
          Return False
       End If
 
-
-      Dim firstPart As String = temporalTextForCheckSumSum.Substring(0, 9)
-
-      Dim temp As String = String.Empty
-      Dim part As String = temporalTextForCheckSumSum
-      Dim temp2 As String = String.Empty
-
       While (True)
-         Dim x As Integer = Integer.Parse(part.Substring(0, 9)) Mod 97
-         temp = x.ToString()
-         temp2 = part.Substring(9)
-         part = temp & temp2
+         part = (Integer.Parse(part.Substring(0, 9)) Mod 97).ToString() & part.Substring(9)
          If part.Length <= 9 Then
             Exit While
          End If
       End While
-      validationResult = (Integer.Parse(part) Mod 97) = 1
-
-
-      Return validationResult
+      Return (Integer.Parse(part) Mod 97) = 1
    End Function
 
 
@@ -227,20 +201,20 @@ Public Class IbanUtils
    ''' </summary>
    Private Shared Function GetCountryCode(ByVal isoCountryCode As String) As String
 
-      Dim var As String = ""
+      Dim digits As String = ""
 
       For index As Integer = 0 To isoCountryCode.Length - 1
          Dim c As String = isoCountryCode.Chars(index).ToString()
          For Each kvp As KeyValuePair(Of String, String) In CountryISOConvertionTable
             If c = kvp.Key Then
-               var += kvp.Value
+               digits += kvp.Value
                Exit For
             End If
          Next
 
       Next
 
-      Return var
+      Return digits
 
    End Function
 End Class

@@ -180,7 +180,6 @@ Partial Public Class MFAIBANFile : Inherits File
     Private Function GetMFAIBAN() As Byte()
 
         Dim lstEVRIVIK As New List(Of String)
-        Dim strLastDate As String = String.Empty
 
         lstEVRIVIK.Add(MFAIBAN_00.Serialize)
 

@@ -20,7 +20,6 @@ Partial Public Class Utils
         ''' day, makes the DateTime constructor throw ArgumentOutOfRangeException.
         ''' </summary>
         Public Shared Function FormatDateLongToDate(ByVal lngDate As Long) As DateTime
-            Dim DateResult As DateTime = New DateTime()
             Dim year As Integer = 0
             Dim month As Integer = 0
             Dim day As Integer = 0
@@ -31,9 +30,7 @@ Partial Public Class Utils
             month = inDate.Substring(4, 2)
             day = inDate.Substring(6, 2)
 
-            DateResult = New DateTime(year, month, day)
-
-            Return DateResult
+            Return New DateTime(year, month, day)
         End Function
 
         ''' <summary>

@@ -292,9 +292,6 @@ Public Class Pain001File
     ''' schema sequences prescribe, so moving an append yields a file that fails validation.
     ''' </summary>
     Private Function GetPain001() As Byte()
-        Dim fileString As String = String.Empty
-
-        Dim datetimeString As String = String.Empty
         Dim sbuilder As New System.Text.StringBuilder()
         sbuilder.Append("<?xml version=""1.0"" encoding=""utf-8"" standalone=""yes""?>")
         sbuilder.Append("<Document xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" xmlns=""urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"">")
@@ -335,9 +332,8 @@ Public Class Pain001File
                 sbuilder.Append("<NbOfTxs>" & paymentGroup.NumberOfTxons & "</NbOfTxs>") 'pain001.PmtInf.NbofTxs
             End If
             If paymentGroup.ControlSum IsNot Nothing Then
-                Dim ctrlSum As New Decimal()
                 ' Math.Round defaults to round-half-to-even, so 10.125 is written as 10.12.
-                ctrlSum = Math.Round(CType(paymentGroup.ControlSum, Decimal), 2)
+                Dim ctrlSum As Decimal = Math.Round(CType(paymentGroup.ControlSum, Decimal), 2)
                 'pain001.PmtInf.CtrlSum
                 sbuilder.Append("<CtrlSum>" & ctrlSum.ToString().Replace(",", ".") & "</CtrlSum>")
             End If

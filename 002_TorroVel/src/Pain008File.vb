@@ -105,8 +105,6 @@ Public Class Pain008File
 	''' <returns>Byte array with the converted file</returns>
 	Public Overrides Function SaveFile() As Byte()
 		Dim byResult As Byte() = Nothing
-		Dim lstFileContent As New List(Of String)
-		Dim sResult As String = String.Empty
 
 		' Only Pain008 is handled. Any other target type returns Nothing.
 		Select Case Me.TargetFileType
@@ -122,8 +120,6 @@ Public Class Pain008File
 	''' </summary>
 	Private Function GetPain008() As Byte()
 		Dim lstFileContent As List(Of String)
-		Dim sResult As String = String.Empty
-		Dim sTemp As String = String.Empty
 		Dim sb As New StringBuilder()
 		' The XML is built by concatenation, so element order must follow the schema sequence;
 		' moving a line makes the output fail validation. Text values pass through XMLSanitize,

@@ -18,8 +18,6 @@ Partial Public Class Utils
 
             Dim CountOfIncompatibleCharactersFor737 As Integer
 
-            Dim CountOfIncompatibleCharactersForDefaultCodePage As Integer
-
             If ByPass737 Then
                 ENC = Text.Encoding.GetEncoding(1253)
             Else
@@ -28,10 +26,6 @@ Partial Public Class Utils
                 ' positions.
                 CountOfIncompatibleCharactersFor737 = _
                     (From number In sourceStream.ToArray() Where number >= 128 And number <= 159 Select number).Count()
-
-                CountOfIncompatibleCharactersForDefaultCodePage = _
-                    (From number In sourceStream.ToArray() _
-                     Where number >= 193 And number <= 223 Select number).Count()
                 If CountOfIncompatibleCharactersFor737 > 0 Then
                     ENC = Text.Encoding.GetEncoding(737)
                 End If
@@ -39,7 +33,7 @@ Partial Public Class Utils
 
             ' Rewinds the copy, which CopyTo left at its end; without this ReadToEnd returns
             ' nothing.
-            sourceStream.Position = Nothing
+            sourceStream.Position = 0
             Dim reader = New StreamReader(sourceStream, ENC)
 
             Try
@@ -50,9 +44,9 @@ Partial Public Class Utils
                 result = fileData.Split(vbLf).ToList()
                 ' Rewinds the caller's stream to the start so it can be read again. This needs a
                 ' seekable stream.
-                fileStream.Position = Nothing
+                fileStream.Position = 0
             Finally
-                If reader IsNot Nothing = True Then
+                If reader IsNot Nothing Then
                     ' Disposing the reader also closes sourceStream.
                     reader.Dispose()
                 End If
@@ -72,13 +66,13 @@ Partial Public Class Utils
             Dim sourceStream As New MemoryStream()
 
             fileStream.CopyTo(sourceStream)
-            sourceStream.Position = Nothing
+            sourceStream.Position = 0
 
             Using stringReader As New StreamReader(sourceStream, Text.Encoding.UTF8)
                 Dim fileData = stringReader.ReadToEnd()
                 result = fileData.Split(New String() {"<?xml version=""1.0"" encoding=""UTF-8""?>"}, _
                                         StringSplitOptions.RemoveEmptyEntries).ToList()
-                fileStream.Position = Nothing
+                fileStream.Position = 0
             End Using
 
             Return result
@@ -93,7 +87,7 @@ Partial Public Class Utils
             Dim lic As New Aspose.Cells.License()
             lic.SetLicense("Aspose.Cells.lic")
 
-            result = New Workbook(CType(fileStream, System.IO.Stream))
+            result = New Workbook(fileStream)
 
             Return result
         End Function
@@ -107,9 +101,7 @@ Partial Public Class Utils
             settings.IgnoreWhitespace = True
 
             Using reader = XmlReader.Create(fileStream, settings)
-                Dim result = XDocument.Load(reader, System.Xml.Linq.LoadOptions.SetBaseUri)
-
-                Return result
+                Return XDocument.Load(reader, System.Xml.Linq.LoadOptions.SetBaseUri)
             End Using
         End Function
 

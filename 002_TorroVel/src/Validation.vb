@@ -4,7 +4,6 @@ Partial Public Class Utils
         ''' The whole string must be 15 digits.
         ''' </summary>
         Public Shared Function ValidateLocalAccount(ByVal strAccount As String) As Boolean
-            Dim Result As String = String.Empty
             Dim rx = New Text.RegularExpressions.Regex("^[0-9]{15}$")
             Return rx.IsMatch(strAccount)
         End Function
