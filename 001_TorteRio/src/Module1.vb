@@ -560,7 +560,6 @@ errorproc:
         ' the pain.001 conversion.
         If InStr(mainForm.CommonDialog1Open.FileName.ToUpper, ".xml".ToUpper) > 0 Then
 
-            Dim mStream As New MemoryStream
             Dim bytes() As Byte = Nothing
             Dim gFile As New TorroVel.GenericFile
             Dim fTransferType As TorroVel.FileType
@@ -642,10 +641,10 @@ errorproc:
                 'ελέγχει αν ο χρεούμενος είναι σωστός
                 If InStr(Mid(InputFile, 1, 15), "GR") = 0 Then
                     Dim acc As String
-                    Dim res As String
+                    Dim bankCode As String
                     acc = Mid(InputFile, 1, 15)
-                    res = "014"
-                    If validateCheckDigit(acc, res) = False Then
+                    bankCode = "014"
+                    If validateCheckDigit(acc, bankCode) = False Then
                         HideAllControls()
                         Cursor.Current = Cursors.Arrow
                         MsgBox("Ο χρεούμενος λογαριασμός στο αρχείο είναι λανθασμένος", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
@@ -1490,23 +1489,20 @@ Label1:
     ' Επιστρέφει το όνομα του αρχείου, σπασμένο σε γραμμές των 80 χαρακτήρων αν είναι μεγάλο.
     Function ShowFileName() As String
         On Error GoTo errorproc
-        Dim anamesi As Integer
-        Dim whateverposition As Integer
+        Dim nameLength As Integer
+        Dim position As Integer
         Dim resto As String
         Dim groupnum As Integer
         groupnum = 80
-
-        Dim loop01 As Integer
-        loop01 = groupnum
         If SelectedFileName <> "" Then
-            anamesi = Len(SelectedFileName)
+            nameLength = Len(SelectedFileName)
 
             ' A name over 80 characters is split into 80-character lines joined by line feeds and
             ' is returned without Files_Location. A shorter name gets Files_Location in front.
-            If anamesi > groupnum Then
-                For whateverposition = 0 To anamesi Step groupnum
+            If nameLength > groupnum Then
+                For position = 0 To nameLength Step groupnum
 
-                    resto = resto & Mid(SelectedFileName, whateverposition + 1, (loop01)) & vbLf
+                    resto = resto & Mid(SelectedFileName, position + 1, groupnum) & vbLf
                 Next
                 ShowFileName = resto
 
@@ -1873,7 +1869,6 @@ LABELERROR:
         ' Example "123456783": 256+256+192+128+80+48+28+16 = 1004, and 1004 mod 11 = 3.
         Dim iAfm(9) As Short
         Dim iMod As Object = 0
-        Dim sDiv As Object = 0
         Dim iSum As Object = 0
         Dim i As Short
         Dim Dive As Object = 512
@@ -1884,7 +1879,7 @@ LABELERROR:
         End If
 
         For i = 1 To Len(sAfm)
-            iAfm(i) = CStr(Mid(sAfm, i, 1))
+            iAfm(i) = Mid(sAfm, i, 1)
         Next i
 
         ' Dive is halved before it is used, so the first weight is 256, not 512.
@@ -1893,7 +1888,6 @@ LABELERROR:
             iSum = iSum + (iAfm(iMod) * Dive)
         Next iMod
 
-        sDiv = CShort(iSum / 11)
         Dimod = iSum Mod 11
 
         ' Remainder 10 has no single digit, so it is compared as 0.
@@ -1917,7 +1911,6 @@ LABELERROR:
         ' 512+512+384+256+160+96+56+32+18 = 2026, and 2026 mod 11 = 2.
         Dim iAme(10) As Short
         Dim iMod As Object = 0
-        Dim sDiv As Object = 0
         Dim iSum As Object = 0
         Dim i As Short
         Dim Dive As Object = 1024
@@ -1927,7 +1920,7 @@ LABELERROR:
         End If
 
         For i = 1 To Len(sAME)
-            iAme(i) = CStr(Mid(sAME, i, 1))
+            iAme(i) = Mid(sAME, i, 1)
         Next i
 
         For iMod = 1 To 9
@@ -2151,14 +2144,14 @@ LABELERROR:
     'Πριν ο χρήστης προχωρήσει σε άλλη ενέργεια, ελέγχει αν το αρχείο που είχε ανοίξει έχει αποθηκευθεί και αν όχι εμφανίζει μήνυμα.
     Public Function CheckSavedWhenNavigate() As Boolean
         On Error GoTo errorproc
-        Dim rowc5 As Short
+        Dim answer As Short
         If FileSaved = True Then
             Return True
         End If
         ' DefaultButton2 makes No the default, so pressing Enter keeps the user on the unsaved
         ' file.
-        rowc5 = MsgBox(ExitMessageNavigate, MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "Επιβεβαίωση εξόδου")
-        If rowc5 = MsgBoxResult.Yes Then
+        answer = MsgBox(ExitMessageNavigate, MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "Επιβεβαίωση εξόδου")
+        If answer = MsgBoxResult.Yes Then
             ' επέστρεψε true
             Return True
         End If
@@ -2171,33 +2164,33 @@ errorproc:
     'Ελέγχει όλες τις εγγραφές πριν αποθηκευθεί το αρχείο και εμφανίζει κατάλληλο μήνυμα αν κάποια δεν είναι έγκυρη.
     Public Function CheckBeforeSaveFile() As Boolean
         Dim tempresult As String
-        Dim s9 As String
+        Dim row As String
         Dim result As Object
         Dim errorlines As String
-        Dim i As Object, c5 As Short
-        Dim i6, j7, k6 As Integer
+        Dim i As Object, rowNumber As Short
+        Dim tab1, tab2, tab3 As Integer
         Dim month As Object
         Dim year As Object
 
-        ' c5 numbers only the non-blank rows, starting at 1, and is used in the messages. Checking
+        ' rowNumber numbers only the non-blank rows, starting at 1, and is used in the messages. Checking
         ' stops at the first invalid row.
-        c5 = 1
+        rowNumber = 1
         For i = 0 To mainForm.AccountsFile.Items.Count - 1
             If Not (IsDBNull(mainForm.AccountsFile.Items.Count)) And (Not LTrim(RTrim(GetItemString(mainForm.AccountsFile, i))) = "") Then
 
-                s9 = LTrim(RTrim(mainForm.AccountsFile.Items(i)))
+                row = LTrim(RTrim(mainForm.AccountsFile.Items(i)))
 
-                If InStr(Mid(s9, 1, 15), "GR") = 0 Then s9.Replace(Mid(s9, 1, 15), IBANUtils.GetIbanAccount(IBANUtils.CountryMode.GR, IBANUtils.BankMode.GalroTor, Mid(s9, 1, 15)))
+                If InStr(Mid(row, 1, 15), "GR") = 0 Then row.Replace(Mid(row, 1, 15), IBANUtils.GetIbanAccount(IBANUtils.CountryMode.GR, IBANUtils.BankMode.GalroTor, Mid(row, 1, 15)))
 
                 Select Case sTransferType
 
                     Case "00", "01", "02", "03", "04"
-                        i6 = InStr(1, s9, vbTab)
-                        j7 = InStr(i6 + 1, s9, vbTab)
-                        k6 = InStr(j7 + 1, s9, vbTab)
+                        tab1 = InStr(1, row, vbTab)
+                        tab2 = InStr(tab1 + 1, row, vbTab)
+                        tab3 = InStr(tab2 + 1, row, vbTab)
 
                         ' Έλεγχος χρεούμενου και πιστούμενου
-                        tempresult = CheckAccountFromAndTo(mainForm.CreditAccount.Text, Mid(s9, 1, 27), 0)
+                        tempresult = CheckAccountFromAndTo(mainForm.CreditAccount.Text, Mid(row, 1, 27), 0)
                         If tempresult <> "OK" Then
                             MsgBox(tempresult, MsgBoxStyle.Critical, "Σφάλμα χρήστη")
                             Return False
@@ -2209,8 +2202,8 @@ errorproc:
                             Return False
                         End If
 
-                        If Not validateCheckDigit(Mid(s9, 1, 27), "014") Then
-                            MsgBox("Ο πιστούμενος λογαριασμός στην γραμμή " & CStr(c5) & "είναι λανθασμένος", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
+                        If Not validateCheckDigit(Mid(row, 1, 27), "014") Then
+                            MsgBox("Ο πιστούμενος λογαριασμός στην γραμμή " & CStr(rowNumber) & "είναι λανθασμένος", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
                             Return False
                         End If
 
@@ -2219,14 +2212,14 @@ errorproc:
                             Return False
                         End If
 
-                        If Not CheckAccount(Mid(s9, 1, 27), "Debit", sTransferType) Then
-                            MsgBox("Ο πιστούμενος λογαριασμός στην γραμμή " & CStr(c5) & "δεν είναι αποδεκτός", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
+                        If Not CheckAccount(Mid(row, 1, 27), "Debit", sTransferType) Then
+                            MsgBox("Ο πιστούμενος λογαριασμός στην γραμμή " & CStr(rowNumber) & "δεν είναι αποδεκτός", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
                             Return False
                         End If
 
 
                         ' Έλεγχος ποσού
-                        result = checkammount(mainForm.CreditAccount.Text, Mid(s9, i6 + 1, (j7 - i6) - 1), 0)
+                        result = checkammount(mainForm.CreditAccount.Text, Mid(row, tab1 + 1, (tab2 - tab1) - 1), 0)
 
                         If result <> "OK" Then
                             MsgBox(result, MsgBoxStyle.Critical, "Σφάλμα χρήστη")
@@ -2234,8 +2227,8 @@ errorproc:
                         End If
 
                     Case "20" 'ΦΠΑ
-                        i6 = InStr(1, s9, vbTab)
-                        j7 = i6 + 12
+                        tab1 = InStr(1, row, vbTab)
+                        tab2 = tab1 + 12
 
                         If Not CheckAccount(mainForm.CreditAccount.Text, "Credit", sTransferType) Then
                             MsgBox("Ο χρεούμενος λογαριασμός δεν είναι αποδεκτός", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
@@ -2247,13 +2240,13 @@ errorproc:
                             Return False
                         End If
 
-                        If Not CheckAFM(Mid(s9, 1, 9)) Then ' έλεγχος ΑΦΜ
+                        If Not CheckAFM(Mid(row, 1, 9)) Then ' έλεγχος ΑΦΜ
                             MsgBox("Το Α.Φ.Μ. είναι λανθασμένο!", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
                             Return False
                         End If
 
 
-                        result = checkammount(mainForm.CreditAccount.Text, (Mid(s9, i6 + 1, 11)), 0)
+                        result = checkammount(mainForm.CreditAccount.Text, (Mid(row, tab1 + 1, 11)), 0)
 
                         If result <> "OK" Then
                             MsgBox(result, MsgBoxStyle.Critical, "Σφάλμα χρήστη")
@@ -2261,8 +2254,8 @@ errorproc:
                         End If
 
                     Case "21" ' ΙΚΑ
-                        i6 = InStr(1, s9, vbTab)
-                        j7 = InStr(i6 + 1, s9, vbTab)
+                        tab1 = InStr(1, row, vbTab)
+                        tab2 = InStr(tab1 + 1, row, vbTab)
 
                         If Not CheckAccount(mainForm.CreditAccount.Text, "Credit", sTransferType) Then
                             MsgBox("Ο χρεούμενος λογαριασμός δεν είναι αποδεκτός", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
@@ -2274,19 +2267,19 @@ errorproc:
                             Return False
                         End If
 
-                        If Not CheckAFM(Mid(s9, 1, 9)) Then ' έλεγχος ΑΦΜ
-                            MsgBox("Το Α.Φ.Μ. στην γραμμή " & CStr(c5) & " είναι λανθασμένο!", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
+                        If Not CheckAFM(Mid(row, 1, 9)) Then ' έλεγχος ΑΦΜ
+                            MsgBox("Το Α.Φ.Μ. στην γραμμή " & CStr(rowNumber) & " είναι λανθασμένο!", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
                             Return False
                         End If
 
 
-                        result = checkammount(mainForm.CreditAccount.Text, Mid(s9, i6 + 1, (j7 - i6) - 1), 0)
+                        result = checkammount(mainForm.CreditAccount.Text, Mid(row, tab1 + 1, (tab2 - tab1) - 1), 0)
                         If result <> "OK" Then
-                            errorlines = errorlines & CStr(c5) & ","
+                            errorlines = errorlines & CStr(rowNumber) & ","
                             Return False
                         End If
-                        If Not checkAME(Mid(s9, j7 + 1, 10)) Then
-                            MsgBox("Το A.M.E. στην γραμμή " & CStr(c5) & " είναι λανθασμένο!", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
+                        If Not checkAME(Mid(row, tab2 + 1, 10)) Then
+                            MsgBox("Το A.M.E. στην γραμμή " & CStr(rowNumber) & " είναι λανθασμένο!", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
                             Return False
                         End If
 
@@ -2307,8 +2300,8 @@ errorproc:
                         End If
                     Case "22" ' OAEE
                         'Ελέγχει τον κωδικό πληρωμής
-                        i6 = InStr(1, s9, vbTab)
-                        j7 = i6 + 12
+                        tab1 = InStr(1, row, vbTab)
+                        tab2 = tab1 + 12
                         If Not CheckAccount(mainForm.CreditAccount.Text, "Credit", sTransferType) Then
                             MsgBox("Ο χρεούμενος λογαριασμός δεν είναι αποδεκτός", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
                             Return False
@@ -2319,36 +2312,36 @@ errorproc:
                             Return False
                         End If
 
-                        If Not CheckTEVE(Mid(s9, 1, 13)) Then
-                            MsgBox("Ο Κωδικός εντολής πληρωμής OAEE στην γραμμή " & CStr(c5) & " είναι λανθασμένος", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
-                            errorlines = errorlines & CStr(c5) & ","
+                        If Not CheckTEVE(Mid(row, 1, 13)) Then
+                            MsgBox("Ο Κωδικός εντολής πληρωμής OAEE στην γραμμή " & CStr(rowNumber) & " είναι λανθασμένος", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
+                            errorlines = errorlines & CStr(rowNumber) & ","
                             Return False
                         End If
 
 
                         ' These are the same caps readfile applies: code digit 12 of 1-6 allows
                         ' 5000 and 0 allows 50000. Val reads only the whole part before any comma.
-                        If (Val(Mid(s9, 12, 1)) >= 1 And Val(Mid(s9, 12, 1)) <= 6) Then
-                            If Val(Mid(s9, i6 + 1, 11)) > 5000 Then
+                        If (Val(Mid(row, 12, 1)) >= 1 And Val(Mid(row, 12, 1)) <= 6) Then
+                            If Val(Mid(row, tab1 + 1, 11)) > 5000 Then
                                 MsgBox("To ποσό πληρωμής δεν πρέπει να υπερβαίνει τα 5000 Ευρώ", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
                                 Return False
                             End If
                         End If
-                        If (Val(Mid(s9, 12, 1)) = 0) Then
-                            If Val(Mid(s9, i6 + 1, 11)) > 50000 Then
+                        If (Val(Mid(row, 12, 1)) = 0) Then
+                            If Val(Mid(row, tab1 + 1, 11)) > 50000 Then
                                 MsgBox("To ποσό πληρωμής δεν πρέπει να υπερβαίνει τα 50000 Ευρώ", MsgBoxStyle.Critical, "Σφάλμα χρήστη")
                                 Return False
                             End If
                         End If
                         ' Έλεγχος ποσού
-                        result = checkammount(mainForm.CreditAccount.Text, Mid(s9, i6 + 1, 11), 0)
+                        result = checkammount(mainForm.CreditAccount.Text, Mid(row, tab1 + 1, 11), 0)
                         If result <> "OK" Then
                             MsgBox(result, MsgBoxStyle.Critical, "Σφάλμα χρήστη")
                             Return False
                         End If
                 End Select
 
-                c5 += 1
+                rowNumber += 1
             End If
         Next i
 

@@ -33,8 +33,6 @@ Module ReadOtherFiles
 
         Dim myInputBuffer() As Object
 
-        Dim Temp_maxRecords As Short = 3  'Maximum invalid records to be displayed
-
         maxRecords = 0
         totalRecords = 0
         Cursor.Current = Cursors.WaitCursor
@@ -483,7 +481,7 @@ ErrLine:
         Dim xreousi_imera As String
         Dim AmountAccount As String
         Dim Temp As Object
-        Dim HOCBA As Object
+        Dim futureOrderLines As Object
         Dim k As Object
         Dim accountsCheck As Object
         Dim amountCheck As Object
@@ -497,9 +495,8 @@ ErrLine:
         Dim myCheckRecords() As String
         Dim myCheckTheDate() As String
 
-        Dim Temp_maxRecords As Short = 3  'Maximum invalid records to be displayed
         Dim exoflisi_exeption As Boolean
-        Dim kati As Boolean
+        Dim differentDebitAccounts As Boolean
         Dim validdatecheck As Boolean
 
         Dim totalAmount As String
@@ -520,7 +517,7 @@ ErrLine:
         Initialize()
 
         exoflisi_exeption = False
-        kati = False
+        differentDebitAccounts = False
         validdatecheck = False
 
         Select Case sTransferType
@@ -589,7 +586,7 @@ ErrLine:
 
                 For k = 1 To counter
                     If myCheckRecords(k) <> Proeleuseis And myCheckRecords(k) <> "" Then
-                        kati = True
+                        differentDebitAccounts = True
                     End If
                 Next
 
@@ -652,7 +649,7 @@ ErrLine:
                                 If CStr(dmetafora) = "2" Then
                                     If sTransferType <> "04" Then
                                         exoflisi_exeption = True
-                                        HOCBA = HOCBA & CStr(counter) & ","
+                                        futureOrderLines = futureOrderLines & CStr(counter) & ","
                                     Else
                                         date_correct = Mid(lNextOrder, 45, 8)
 
@@ -760,7 +757,7 @@ NextRecord:
         counter = counter - 1
 
 
-        If kati Then
+        If differentDebitAccounts Then
             MsgBox("Στο αρχείο βρεθήκαν εγγραφές με διαφορετικούς χρεούμενους λογαριασμούς" + vbLf + _
                  "Για να φορτώσετε το αρχείο πρέπει όλες οι εγγραφές να έχουν τον ίδιο χρεούμενο λογαριασμό." _
                  , MsgBoxStyle.Critical, "Προβληματικό αρχείο")
@@ -774,7 +771,7 @@ NextRecord:
 
 
         If exoflisi_exeption Then
-            MsgBox("Στο αρχείο βρεθήκαν εγγραφές που περιέχουν μελλοντικές εντολές στις γραμμές: " & vbLf & HOCBA & vbLf & _
+            MsgBox("Στο αρχείο βρεθήκαν εγγραφές που περιέχουν μελλοντικές εντολές στις γραμμές: " & vbLf & futureOrderLines & vbLf & _
                    "Για να φορτώσετε το αρχείο πρέπει όλες οι εγγραφές να είναι άμεσες." _
                    , MsgBoxStyle.Critical, "Προβληματικό αρχείο")
 

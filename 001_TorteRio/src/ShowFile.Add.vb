@@ -21,7 +21,6 @@ Partial Friend Class ShowFile
         Dim sCheckDebit As String
         Dim sReasonTo As String
         Dim mycode, myyear, sReasonFrom As String
-        Dim sTMP5 As String
         On Error GoTo PROC_ERR
         If CheckNulls() = False Then
             Exit Sub
@@ -215,7 +214,6 @@ Partial Friend Class ShowFile
 
                 End Select
 
-                sTMP5 = mycode & myyear
                 ' Only this record trims DebitAccount before writing it.
                 REcord = LTrim(RTrim(DebitAccount.Text)) & vbTab & Space(11 - Len(Formatnum(Amount.Text))) & Formatnum(Amount.Text) & vbTab & ReasonFrom.Text
 
