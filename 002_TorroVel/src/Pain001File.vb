@@ -459,8 +459,7 @@ Public Class Pain001File
         Dim fileStringList As New List(Of String)
         fileStringList.Add(sbuilder.ToString())
 
-        Dim fileByteArray As Byte() = Utils.File.SaveTextFile(fileStringList, True)
-        Return fileByteArray
+        Return Utils.File.SaveTextFile(fileStringList, True)
     End Function
 #End Region
 

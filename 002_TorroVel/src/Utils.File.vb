@@ -83,13 +83,10 @@ Partial Public Class Utils
         ''' is read from its current position and is neither rewound nor closed.
         ''' </summary>
         Public Shared Function LoadExcelFile(ByVal fileStream As Stream) As Workbook
-            Dim result As Workbook
             Dim lic As New Aspose.Cells.License()
             lic.SetLicense("Aspose.Cells.lic")
 
-            result = New Workbook(fileStream)
-
-            Return result
+            Return New Workbook(fileStream)
         End Function
 
         Public Shared Function LoadXMLFile(ByVal fileStream As Stream) As XDocument
