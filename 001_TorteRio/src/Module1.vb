@@ -2172,8 +2172,8 @@ errorproc:
         Dim month As Object
         Dim year As Object
 
-        ' rowNumber numbers only the non-blank rows, starting at 1, and is used in the messages. Checking
-        ' stops at the first invalid row.
+        ' rowNumber numbers only the non-blank rows, starting at 1, and is used in the messages.
+        ' Checking stops at the first invalid row.
         rowNumber = 1
         For i = 0 To mainForm.AccountsFile.Items.Count - 1
             If Not (IsDBNull(mainForm.AccountsFile.Items.Count)) And (Not LTrim(RTrim(GetItemString(mainForm.AccountsFile, i))) = "") Then
