@@ -54,12 +54,13 @@ Public MustInherit Class AWBTextFile : Inherits File
 
     ''' <summary>
     ''' The file's lines: the header, then one line per transfer. As ReadAWB reads it, a dated
-    ''' file's row has the message to the beneficiary as its fourth and last field.
+    ''' file's row has the message to the beneficiary as its fourth and last field, left out
+    ''' when there is none, as the program writes it.
     ''' </summary>
     Protected Shared Function WriteAWB(ByVal header As AWB_00, ByVal details As IEnumerable(Of AWB_01)) As Byte()
         Dim fileRows As New List(Of String) From {header.Serialize}
         fileRows.AddRange(details.Select(Function(r) If(header.TransferDate = String.Empty, r.Serialize,
-            New AWB_01 With {.CreditAccount = r.CreditAccount, .Amount = r.Amount, .ReasonDepositor = r.ReasonDepositor, .ReasonBeneficiary = r.RemittanceInfo}.Serialize)))
+            New AWB_01 With {.CreditAccount = r.CreditAccount, .Amount = r.Amount, .ReasonDepositor = r.ReasonDepositor, .ReasonBeneficiary = r.RemittanceInfo}.Serialize.Replace(vbTab & vbCrLf, vbCrLf))))
         Return Utils.File.SaveTextFile(fileRows, False)
     End Function
 End Class

@@ -127,7 +127,7 @@ Public Class FileTests
         Dim day As New Date(Now.Year + 1, 1, 5)
         IO.File.WriteAllText(txt, "100002101000001" & vbTab & Format(day, "dd/MM/yyyy") & vbTab & "0002" & vbCrLf &
                              "100002000000003" & vbTab & "10,00" & vbTab & "REASON04" & vbTab & "Remittance text here" & vbCrLf &
-                             "GR6301401000100002000000004" & vbTab & "20,00" & vbTab & "REASON2" & vbTab & "Second message" & vbCrLf)
+                             "GR6301401000100002000000004" & vbTab & "20,00" & vbTab & "REASON2" & vbCrLf)
         Dim savedXml As String = IO.Path.ChangeExtension(saved, ".xml")
         For Each name In {txt, saved, savedXml}
             ProgramRun.Run(Sub()
@@ -156,7 +156,6 @@ Public Class FileTests
         Dim pain As String = IO.File.ReadAllText(savedXml)
         Assert.Equal(2, Text.RegularExpressions.Regex.Matches(pain, "<ReqdExctnDt>" & Format(day, "yyyy-MM-dd") & "</ReqdExctnDt>").Count)
         Assert.Contains("<InstdAmt Ccy=""EUR"">20</InstdAmt>", pain)
-        Assert.Contains("Second message", pain)
         Assert.Contains("Remittance text here", pain)
     End Sub
 End Class
